@@ -1,0 +1,45 @@
+using System.Windows.Forms;
+
+namespace SoldeTec
+{
+	public class ToolBarItem : ItemBase
+	{
+		string _Name;
+		string _IconName;
+		object _Tag;
+
+		public event ToolBarItemClickHandler OnClick;
+
+		public object Tag
+		{
+			set{_Tag = value;}
+			get{return _Tag;}
+		}
+
+		public string IconName
+		{
+			set{_IconName = value;}
+			get{return _IconName;}
+		}
+
+		public string Name
+		{
+			set{_Name= value;}
+			get{return _Name;}
+		}
+
+		public ToolBarItem(string name, string iconName, object tag, object parent): base(parent)
+		{
+			_Name = name;
+			_IconName = iconName;
+			_Tag = tag;
+		}
+
+		public void Click(object source)
+		{
+			if (OnClick != null)
+				OnClick(this, source);
+		}
+
+	}
+}
