@@ -1,0 +1,67 @@
+// The host stand-in's main window: a menu of Application.MainMenuItems and a status bar that shows
+// Application.ShowStatus.
+using System;
+using System.Windows.Forms;
+
+namespace RSHost
+{
+	public class MainWindow : Form
+	{
+		public readonly ToolStripMenuItem AddInsMenu = new ToolStripMenuItem("Add-ins");
+		public readonly ToolStripStatusLabel Status = new ToolStripStatusLabel();
+
+		public MainWindow()
+		{
+			Text = "RSHost";
+			Width = 800;
+			Height = 120;
+			var menu = new MenuStrip();
+			menu.Items.Add(AddInsMenu);
+			var statusBar = new StatusStrip();
+			statusBar.Items.Add(Status);
+			Controls.Add(menu);
+			Controls.Add(statusBar);
+			MainMenuStrip = menu;
+			SoldeTec.Application.OnShowStatus += ShowStatus;
+			SoldeTec.Application.MainMenuItems.OnItemCollectionAdd += MenuChanged;
+			SoldeTec.Application.MainMenuItems.OnItemCollectionRemove += MenuChanged;
+			SoldeTec.Application.DataService.Datasave.OnMenusUpdated += MenusUpdated;
+			ShowMenu();
+		}
+
+		void ShowStatus(object source, SoldeTec.StringArgs e)
+		{
+			Status.Text = e.Data;
+		}
+
+		void MenuChanged(SoldeTec.CollectionBase collection, SoldeTec.ItemEventArgs e)
+		{
+			ShowMenu();
+		}
+
+		void MenusUpdated(object sender, EventArgs e)
+		{
+			ShowMenu();
+		}
+
+		/// <summary>Lists the main menu items; choosing one calls its Click with this window.</summary>
+		void ShowMenu()
+		{
+			AddInsMenu.DropDownItems.Clear();
+			foreach (SoldeTec.MainMenuItem item in SoldeTec.Application.MainMenuItems)
+			{
+				SoldeTec.MainMenuItem chosen = item;
+				AddInsMenu.DropDownItems.Add(item.Name, null, (s, e) => chosen.Click(this));
+			}
+		}
+
+		protected override void OnFormClosed(FormClosedEventArgs e)
+		{
+			SoldeTec.Application.OnShowStatus -= ShowStatus;
+			SoldeTec.Application.MainMenuItems.OnItemCollectionAdd -= MenuChanged;
+			SoldeTec.Application.MainMenuItems.OnItemCollectionRemove -= MenuChanged;
+			SoldeTec.Application.DataService.Datasave.OnMenusUpdated -= MenusUpdated;
+			base.OnFormClosed(e);
+		}
+	}
+}
