@@ -46,6 +46,11 @@ namespace RSHost
 		{
 			return Guid.NewGuid().ToString("N");
 		}
+
+		public UsersExplorer GetUsersExplorer()
+		{
+			return new UsersExplorer();
+		}
 	}
 
 	/// <summary>The host's file server: copies of the file store's files.</summary>
