@@ -86,7 +86,7 @@ Public Class Form1
             .DefaultCellStyle.SelectionForeColor = SystemColors.HighlightText
             .DefaultCellStyle.SelectionBackColor = SystemColors.Highlight
             .BackgroundColor = Color.White
-            .ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText
+            .ClipboardCopyMode = DataGridViewClipboardCopyMode.Disable
             .RowsDefaultCellStyle.BackColor = Color.FromArgb(225, 229, 249)
 
             .AlternatingRowsDefaultCellStyle.BackColor = Color.WhiteSmoke
@@ -185,8 +185,9 @@ Public Class Form1
             userSelection = 2
             AddUsers()
             Me.BarEditItem1.EditValue = String.Empty
-        Else
-            ' Unchecking this item falls back to Active, so one consultant filter always applies.
+        ElseIf Not Me.BarCheckItem3.Checked Then
+            ' Unchecking this item by itself (not by checking Suspended) falls back to Active, so one
+            ' consultant filter always applies.
             Me.BarCheckItem2.Checked = True
         End If
 
@@ -300,9 +301,9 @@ Public Class Form1
 
         Dim dt As DataTable = Nothing
         ' The fixed yyyy-MM-dd format keeps the SQL date literal independent of the regional
-        ' short-date setting.
+        ' short-date setting. The end date runs to the end of its day, so its meetings are listed.
         Dim strStartDate As String = startDate.ToString("yyyy-MM-dd")
-        Dim strEndDate As String = endDate.ToString("yyyy-MM-dd")
+        Dim strEndDate As String = endDate.ToString("yyyy-MM-dd 23:59:59")
         ' The column aliases Contact, 'Meeting Date' and Consultant are looked up by name when the
         ' widths are set below, so renaming one here breaks that step. Type=10 restricts the rows
         ' to meetings.
