@@ -193,8 +193,8 @@ Public Class Form1
 
     Private Sub BarEditItem1_EditValueChanged(sender As System.Object, e As System.EventArgs) Handles BarEditItem1.EditValueChanged
         ' BarCheckItem1's handler acts only when the box is checked, so unchecking it here does
-        ' not reset the consultant.
-        BarCheckItem1.Checked = False
+        ' not reset the consultant. The empty value that All Consultants sets leaves it checked.
+        If Not String.IsNullOrEmpty(BarEditItem1.EditValue) Then BarCheckItem1.Checked = False
         consultant = BarEditItem1.EditValue
         BindingSource1.Filter = SetFilter()
     End Sub

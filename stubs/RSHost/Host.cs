@@ -46,6 +46,12 @@ namespace RSHost
 		{
 			return Guid.NewGuid().ToString("N");
 		}
+
+		/// <summary>Opens the window of a vacancy (its Vacancies row).</summary>
+		public void ShowVacancy(string jobNumber, string company)
+		{
+			new VacancyWindow(jobNumber, company).Show();
+		}
 	}
 
 	/// <summary>The host's file server: copies of the file store's files.</summary>
