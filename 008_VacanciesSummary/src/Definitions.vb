@@ -42,7 +42,7 @@ Public Class Definitions
         ClientSize = New Size(640, 460)
 
         Dim closeButton As New Button With {.Text = "Close", .DialogResult = DialogResult.OK, .Dock = DockStyle.Bottom}
-        Dim textBox As New TextBox With {.Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Vertical, .Dock = DockStyle.Fill,
+        Dim textBox As New TextBox With {.Multiline = True, .ReadOnly = True, .TabStop = False, .ScrollBars = ScrollBars.Vertical, .Dock = DockStyle.Fill,
             .BackColor = SystemColors.Window, .Text = String.Join(Environment.NewLine, Lines)}
         Controls.Add(textBox)
         Controls.Add(closeButton)
