@@ -51,6 +51,12 @@ namespace RSHost
 		{
 			return new UsersExplorer();
 		}
+
+		/// <summary>Opens the window of a vacancy (its Vacancies row).</summary>
+		public void ShowVacancy(string jobNumber, string company)
+		{
+			new VacancyWindow(jobNumber, company).Show();
+		}
 	}
 
 	/// <summary>The host's file server: copies of the file store's files.</summary>
