@@ -1,5 +1,5 @@
 Imports RSDatasave2
-Imports soldeTec = RSFunctions2.Common.ObjectStore
+Imports SoldeTec
 Imports rsProps = RSProperties2.Properties
 Imports rsConstants = RSFunctions2.Common.Constants
 Imports rsApp = RSFunctions2.Common.Application

@@ -356,6 +356,7 @@ Public Class Form1
             End If
 
             With DataGridView1
+                .DataSource = Nothing ' unbinds first, so the columns follow the new table under Mono too
                 .DataSource = BindingSource1
                 .Visible = True
                 .ClearSelection()

@@ -1,4 +1,4 @@
-Imports SoldeTec = RSFunctions2.Common.ObjectStore
+Imports SoldeTec
 Imports rsProps = RSProperties2.Properties
 Imports rsConstants = RSFunctions2.Common.Constants
 

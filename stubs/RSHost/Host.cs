@@ -46,6 +46,22 @@ namespace RSHost
 		{
 			return Guid.NewGuid().ToString("N");
 		}
+
+		public void ShowMyCandidates()
+		{
+			using (var list = new MyCandidatesList())
+				list.ShowDialog();
+		}
+
+		public object GetDataObject()
+		{
+			return new InterviewDataObject();
+		}
+
+		public Form GetNewInterview(object dataObject, string id)
+		{
+			return new InterviewDialog((InterviewDataObject)dataObject, id);
+		}
 	}
 
 	/// <summary>The host's file server: copies of the file store's files.</summary>
