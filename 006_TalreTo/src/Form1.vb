@@ -26,6 +26,7 @@ Public Class Form1
     Private currentYear As Integer
     Private currentMonth As Integer
     Private lastYear As Integer
+    Private viewsDate As Date = Date.Now ' the day Setup builds the quarters and Last Month from (tests set others)
     Private GrossProfitCalc As New GPEstimate
     ''' <summary>
     ''' Stays -1 until a tile is clicked, so a double-click before any drill opens nothing.
@@ -93,8 +94,8 @@ Public Class Form1
     End Sub
 
     Private Sub Setup()
-        currentYear = Date.Now.Year
-        currentMonth = Date.Now.Month
+        currentYear = viewsDate.Year
+        currentMonth = viewsDate.Month
         lastYear = currentYear - 1
         Dim dates As ViewDates
         ' Each branch adds exactly four quarters in date order, and Later and Earlier rely on that
