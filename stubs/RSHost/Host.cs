@@ -57,6 +57,22 @@ namespace RSHost
 		{
 			new VacancyWindow(jobNumber, company).Show();
 		}
+
+		public void ShowMyCandidates()
+		{
+			using (var list = new MyCandidatesList())
+				list.ShowDialog();
+		}
+
+		public object GetDataObject()
+		{
+			return new InterviewDataObject();
+		}
+
+		public Form GetNewInterview(object dataObject, string id)
+		{
+			return new InterviewDialog((InterviewDataObject)dataObject, id);
+		}
 	}
 
 	/// <summary>The host's file server: copies of the file store's files.</summary>
