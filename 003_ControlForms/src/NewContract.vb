@@ -1,0 +1,5 @@
+Public Class NewContract
+    Inherits System.Windows.Forms.Form
+    Public Sub New(ByVal contractId As String)
+    End Sub
+End Class
