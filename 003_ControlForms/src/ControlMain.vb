@@ -195,7 +195,7 @@ Partial Public Class ControlMain
         Dim tabPage As Crownwood.DotNetMagic.Controls.TabPage
         For Each tabPage In leaf2.TabPages
             Select Case tabPage.Title
-                Case "Contracts Summary", "Help", "Contracts", "Data"
+                Case "Contracts Summary", "Current Operatives", "Help", "Contracts", "Data"
                     'do nothing
                 Case Else
                     Dim ArrayHoldOperatives As New ArrayList

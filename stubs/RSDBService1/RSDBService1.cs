@@ -93,10 +93,10 @@ namespace RSDBService1
 		}
 
 		/// <summary>The columns of a database table, and which of them form its primary key.</summary>
-		protected static List<KeyValuePair<string, bool>> Columns(MySqlConnection connection, string table)
+		protected static List<KeyValuePair<string, bool>> Columns(MySqlConnection connection, string table, MySqlTransaction transaction = null)
 		{
 			var columns = new List<KeyValuePair<string, bool>>();
-			using (var command = new MySqlCommand("SELECT COLUMN_NAME, COLUMN_KEY FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND TABLE_NAME = @table ORDER BY ORDINAL_POSITION", connection))
+			using (var command = new MySqlCommand("SELECT COLUMN_NAME, COLUMN_KEY FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND TABLE_NAME = @table ORDER BY ORDINAL_POSITION", connection, transaction))
 			{
 				command.Parameters.AddWithValue("@table", table);
 				using (var reader = command.ExecuteReader())
@@ -193,7 +193,7 @@ namespace RSDBService1
 			{
 				foreach (DataTable table in changes.Tables)
 				{
-					var columns = Columns(connection, table.TableName).Where(c => table.Columns.Contains(c.Key)).ToList();
+					var columns = Columns(connection, table.TableName, transaction).Where(c => table.Columns.Contains(c.Key)).ToList();
 					var keys = columns.Where(c => c.Value).Select(c => c.Key).ToList();
 					if (columns.Count == 0 || keys.Count == 0)
 						continue;

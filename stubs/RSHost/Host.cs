@@ -46,6 +46,18 @@ namespace RSHost
 		{
 			return Guid.NewGuid().ToString("N");
 		}
+
+		/// <summary>The host's quick text dialog for a mobile number (ShowDialog, GetText, Dispose).</summary>
+		public object GetQuickText(string mobile)
+		{
+			return new QuickText(mobile);
+		}
+
+		/// <summary>Shows the contact's window.</summary>
+		public void ShowContact(string id, string name, int page)
+		{
+			new ContactWindow(id, name).Show();
+		}
 	}
 
 	/// <summary>The host's file server: copies of the file store's files.</summary>
@@ -104,8 +116,14 @@ namespace RSHost
 			string typeName = ConfigurationManager.AppSettings["AddIn." + addIn];
 			if (typeName == null)
 				throw new ArgumentException("Unknown add-in: " + addIn);
+			// An add-in with a Document.<name> key edits a document of those tables: it is opened and
+			// made active first, and the window's CloseQuery is asked when it closes.
+			string tables = ConfigurationManager.AppSettings["Document." + addIn];
+			SoldeTec.Document document = tables == null ? null : DocumentData.Open(addIn, tables.Split(','));
 			object started = Activator.CreateInstance(Type.GetType(typeName, true));
 			var form = started as Form;
+			if (form != null && document != null)
+				DocumentData.ShowAsDocument(form, owner as Form, document);
 			if (form != null)
 				form.Show(owner);
 			return started;
