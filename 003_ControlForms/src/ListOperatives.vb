@@ -966,10 +966,9 @@ Public Class ListOperatives
             ' Mon to Sun. The week ending must fall on a Sunday for the tick columns to line up.
             ' Example: week ending Sunday the 14th gives Monday the 8th through Sunday the 14th.
             Dim dtStartDate As Date = weekEnding.AddDays(-6)
-            ' The table is cleared and reloaded with this week's availability for all contacts;
-            ' unsaved Availability changes in memory are dropped.
-            dsData.Tables("Availability").Clear()
-            dsData.Tables("Availability").Merge(SoldeTec.Application.DataService.DataServer.SQLQuery(String.Format("Select * From Availability Where DateAvailable>='{0}T00:00:00' AND DateAvailable<='{1}T23:59:59'", dtStartDate.ToString("yyyy-MM-dd"), Me.weekEnding.ToString("yyyy-MM-dd"))))
+            ' This week's availability for all contacts is merged in from the database; unsaved
+            ' Availability changes in memory (another bookings tab's) are kept.
+            dsData.Tables("Availability").Merge(SoldeTec.Application.DataService.DataServer.SQLQuery(String.Format("Select * From Availability Where DateAvailable>='{0}T00:00:00' AND DateAvailable<='{1}T23:59:59'", dtStartDate.ToString("yyyy-MM-dd"), Me.weekEnding.ToString("yyyy-MM-dd"))), True)
             Dim dvAvail As New DataView(dsData.Tables("Availability"))
 
             ' Re-applied so the loop walks exactly this contract's rows for the selected week.

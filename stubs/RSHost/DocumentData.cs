@@ -78,12 +78,20 @@ namespace RSHost
 				editors.Add(form);
 		}
 
-		/// <summary>Ends the edits of the registered forms still open.</summary>
+		/// <summary>Ends the edits of the registered forms still open. A form that cannot end its edits
+		/// yet (ControlForms' bookings form registers before it has loaded its contract) is passed over,
+		/// as the host does, and the others still end theirs.</summary>
 		public void EndEdits()
 		{
 			editors.RemoveAll(f => f is Control control && control.IsDisposed);
 			foreach (object form in editors.ToList())
-				form.GetType().GetMethod("Endedit", BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase, null, Type.EmptyTypes, null)?.Invoke(form, null);
+			{
+				try
+				{
+					form.GetType().GetMethod("Endedit", BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase, null, Type.EmptyTypes, null)?.Invoke(form, null);
+				}
+				catch (TargetInvocationException) { }
+			}
 		}
 
 		/// <summary>Writes the dataset's changes to the database and accepts them.</summary>

@@ -364,10 +364,14 @@ Public Class ControlFormsTests
     <InlineData(True)>
     <InlineData(False)>
     Public Sub ClosingABookingsTab_WritesItsTickedDaysToAvailability_WhenTheSettingIsOn(showAvailability As Boolean)
+        Contract("C3", "Admin", "Acme", "Cleaning")
         Booking("B1", "C1", "CA1", Sunday, mon:=True)
+        Booking("B3", "C3", "CA3", Sunday, mon:=True)
         Exec("INSERT INTO Availability VALUES ('A1', @p0, 'CA1', 'Booked', 'C1'), ('A2', @p1, 'CA1', 'Booked', 'C2'), ('A3', @p0, 'CA2', 'Available', NULL)", Sunday.AddDays(-5), Sunday.AddDays(-4))
         Open(showAvailability:=showAvailability)
         OpenContract("C1")
+        OpenContract("C3")
+        ' Closing one of two bookings tabs saves, and the save updates the other tab's days too.
         CloseTab("Northgate - Cover")
         Assert.Null(Pages()("Northgate - Cover"))
         Dim rows = Query("SELECT ContactId, DateAvailable, Status, ContractId FROM Availability ORDER BY DateAvailable, ContactId").Rows.Cast(Of DataRow).Select(Function(r) r(0) & "/" & CDate(r(1)).ToString("MM-dd") & "/" & r(2) & "/" & r(3).ToString).ToArray()
@@ -376,7 +380,7 @@ Public Class ControlFormsTests
         Dim wednesday = "CA1/" & Sunday.AddDays(-4).ToString("MM-dd") & "/Booked/C2"
         If showAvailability Then
             ' Monday is ticked: booked on C1. Tuesday is not: freed from C1. Wednesday is C2's.
-            Assert.Equal({"CA1/" & monday, "CA2/" & tuesday & "/Available/", wednesday}, rows)
+            Assert.Equal({"CA1/" & monday, "CA3/" & monday.Replace("C1", "C3"), "CA2/" & tuesday & "/Available/", wednesday}, rows)
         Else
             Assert.Equal({"CA1/" & tuesday & "/Booked/C1", "CA2/" & tuesday & "/Available/", wednesday}, rows)
         End If
