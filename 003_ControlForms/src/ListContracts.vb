@@ -21,7 +21,10 @@ Public Class ListContracts
         Controls.Add(DataGridView1)
         Controls.Add(Label1)
         AddHandler Me.Controller.OnUserSelected, AddressOf OnUserSelected
-        AddHandler DataGridView1.DataBindingComplete, AddressOf SetColumns
+        DataGridView1.AutoGenerateColumns = False
+        For Each name As String In shownColumns
+            DataGridView1.Columns.Add(New DataGridViewTextBoxColumn With {.Name = name, .HeaderText = name, .DataPropertyName = name})
+        Next
         OnUserSelected(user)
         DataGridView1.DataSource = dvContracts
     End Sub
@@ -29,13 +32,6 @@ Public Class ListContracts
     Private Sub OnUserSelected(ByVal user As String)
         dvContracts.RowFilter = String.Format("Username LIKE '{0}*'", user.Replace("'", "''"))
         Label1.Text = dvContracts.Count.ToString & " Contracts for " & If(user = "", "All Users", user)
-    End Sub
-
-    Private Sub SetColumns(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs)
-        For Each column As DataGridViewColumn In DataGridView1.Columns
-            column.Visible = Array.IndexOf(shownColumns, column.Name) >= 0
-            If column.Visible Then column.DisplayIndex = Array.IndexOf(shownColumns, column.Name)
-        Next
     End Sub
 
     Private Sub ListContracts_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed

@@ -42,7 +42,8 @@ Public Class RowEditor
         MaximizeBox = False
         MinimizeBox = False
         StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(3 * 306 + 20, Math.Min(560, CInt(Math.Ceiling(editors.Count / 3)) * 34 + 60))
+        ' Three fields (300 wide and their margins) a row, beside the scroll bar.
+        ClientSize = New Size(3 * 306 + 36, Math.Min(600, CInt(Math.Ceiling(editors.Count / 3)) * 34 + 100))
     End Sub
 
     Private Shared Function NewEditor(ByVal type As Type, ByVal value As Object, ByVal multiline As Boolean) As Control

@@ -1,6 +1,7 @@
-// Stand-ins for two of the host's windows that add-ins open through Factory: the quick text dialog
-// (a text message to a mobile number; the stand-in sends nothing, it hands the text back) and the
-// contact window (here the contact's details, plainly listed).
+// Stand-ins for windows of the host: the quick text dialog and the contact window that add-ins open
+// through Factory (the quick text stand-in sends nothing, it hands the text back; the contact window
+// lists the contact's details plainly), and the contacts list that contacts are dragged from onto
+// the add-ins (as comma-separated "0,<ContactId>", 0 marking a contact).
 using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
@@ -23,6 +24,7 @@ namespace RSHost
 			buttons.Controls.Add(cancel);
 			buttons.Controls.Add(send);
 			Controls.Add(Message);
+			Controls.Add(new Label { Text = "Text to " + mobile, Dock = DockStyle.Top, Height = 22 });
 			Controls.Add(buttons);
 			CancelButton = cancel;
 		}
@@ -51,6 +53,29 @@ namespace RSHost
 				foreach (DataColumn column in contact.Table.Columns)
 					Details.Items.Add(new ListViewItem(new[] { column.ColumnName, contact[column].ToString() }));
 			Controls.Add(Details);
+		}
+	}
+
+	/// <summary>The host's contacts list: every contact, dragged out as "0,ContactId".</summary>
+	public class ContactsExplorer : Form
+	{
+		public readonly ListView Contacts = new ListView { View = View.Details, Dock = DockStyle.Fill, FullRowSelect = true, MultiSelect = false };
+
+		public ContactsExplorer()
+		{
+			Text = "Contacts";
+			ClientSize = new Size(420, 300);
+			Contacts.Columns.Add("Name", 180);
+			Contacts.Columns.Add("Company", 160);
+			Contacts.Columns.Add("Kind", 60);
+			DataTable contacts = SoldeTec.Application.DataService.DataServer.SQLQuery("SELECT ContactId, DisplayName, Company, Descriptor FROM Contacts ORDER BY DisplayName");
+			foreach (DataRow contact in contacts.Rows)
+			{
+				string kind = contact["Descriptor"].ToString() == "1" ? "Client" : contact["Descriptor"].ToString() == "2" ? "Candidate" : contact["Descriptor"].ToString();
+				Contacts.Items.Add(new ListViewItem(new[] { contact["DisplayName"].ToString(), contact["Company"].ToString(), kind }) { Tag = contact["ContactId"].ToString() });
+			}
+			Contacts.ItemDrag += (s, e) => DoDragDrop(new DataObject(DataFormats.CommaSeparatedValue, "0," + ((ListViewItem)e.Item).Tag), DragDropEffects.Copy);
+			Controls.Add(Contacts);
 		}
 	}
 }

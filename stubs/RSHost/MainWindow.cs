@@ -1,5 +1,5 @@
-// The host stand-in's main window: a menu of Application.MainMenuItems and a status bar that shows
-// Application.ShowStatus.
+// The host stand-in's main window: a menu of Application.MainMenuItems, the contacts list (contacts
+// are dragged from it onto the add-ins) and a status bar that shows Application.ShowStatus.
 using System;
 using System.Windows.Forms;
 
@@ -17,6 +17,7 @@ namespace RSHost
 			Height = 120;
 			var menu = new MenuStrip();
 			menu.Items.Add(AddInsMenu);
+			menu.Items.Add("Contacts", null, (s, e) => new ContactsExplorer().Show(this));
 			var statusBar = new StatusStrip();
 			statusBar.Items.Add(Status);
 			Controls.Add(menu);
