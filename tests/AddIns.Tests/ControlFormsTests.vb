@@ -45,7 +45,7 @@ Public Class ControlFormsTests
         Dim settings = NewSettings(login)
         settings.ShowAvailability = showAvailability
         TestHost.Start(settings)
-        main = DirectCast(RSHost.Host.StartAddIn("ControlForms", Nothing), ControlMain)
+        Assert.Empty(CloseDialogs(Sub() main = DirectCast(RSHost.Host.StartAddIn("ControlForms", Nothing), ControlMain)))
         Application.DoEvents()
         Return main
     End Function
@@ -63,6 +63,11 @@ Public Class ControlFormsTests
         End While
         Throw New MissingMemberException(name)
     End Function
+
+    ''' <summary>Clicks a button or menu item whose path shows no message (a message fails the test).</summary>
+    Private Shared Sub Click(item As Object)
+        Assert.Empty(CloseDialogs(Sub() item.PerformClick()))
+    End Sub
 
     Private Shared Sub Handle(target As Object, name As String, ParamArray args() As Object)
         target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
@@ -95,8 +100,13 @@ Public Class ControlFormsTests
         Return Member(Of ToolStripItem)(main, name)
     End Function
 
+    ''' <summary>The user drop-down's items: the users of CustomTables, then "All Users".</summary>
+    Private Function Users() As ToolStripItemCollection
+        Return Member(Of ToolStripDropDownButton)(main, "ToolStripDropDownButton1").DropDownItems
+    End Function
+
     <Fact>
-    Public Sub Opening_ShowsTheUsersContractsThisWeekAndTheHelpSheet()
+    Public Sub Opening_ShowsTheUsersContractsThisWeekAndTheHelpTab()
         Dim status As New List(Of String)
         Dim listen As SoldeTec.Application.StringEventHandler = Sub(s, e) status.Add(e.Data)
         AddHandler SoldeTec.Application.OnShowStatus, listen
@@ -109,13 +119,12 @@ Public Class ControlFormsTests
         Assert.Equal("Control Forms Ready", status.Last())
         Assert.True(DirectCast(Button("ToolStripButton2"), ToolStripButton).Checked)
         Assert.Equal(Sunday.ToString("ddd dd MMM yyyy"), Member(Of TextBox)(Panel(), "TextBox1").Text)
-        Assert.Equal(New String() {"Admin", "Ann", "All Users"}, Member(Of ToolStripDropDownButton)(main, "ToolStripDropDownButton1").DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray())
+        Assert.Equal(New String() {"Admin", "Ann", "All Users"}, Users().Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray())
         Assert.NotNull(Pages()("Help"))
 
-        Dim users = Member(Of ToolStripDropDownButton)(main, "ToolStripDropDownButton1")
-        users.DropDownItems(2).PerformClick()
+        Click(Users()(2))
         Assert.Equal("All Users | Northgate: Cover | Riverside: Groundworks", NodeTexts())
-        users.DropDownItems(1).PerformClick()
+        Click(Users()(1))
         Assert.Equal("Ann | Riverside: Groundworks", NodeTexts())
     End Sub
 
@@ -123,10 +132,10 @@ Public Class ControlFormsTests
     Public Sub WeekButtonsAndCalendar_ChangeTheWeekToItsSunday()
         Open()
         Dim weekText = Member(Of TextBox)(Panel(), "TextBox1")
-        Button("ToolStripButton1").PerformClick()
+        Click(Button("ToolStripButton1"))
         Assert.Equal(Sunday.AddDays(-7).ToString("ddd dd MMM yyyy"), weekText.Text)
         Assert.True(DirectCast(Button("ToolStripButton1"), ToolStripButton).Checked)
-        Button("ToolStripButton3").PerformClick()
+        Click(Button("ToolStripButton3"))
         Assert.Equal(Sunday.AddDays(7).ToString("ddd dd MMM yyyy"), weekText.Text)
         Assert.False(DirectCast(Button("ToolStripButton2"), ToolStripButton).Checked)
         ' A Wednesday picked on the calendar selects the Sunday after it; a Sunday itself.
@@ -137,6 +146,7 @@ Public Class ControlFormsTests
         Assert.Equal(Sunday.ToString("ddd dd MMM yyyy"), weekText.Text)
         Assert.True(DirectCast(Button("ToolStripButton2"), ToolStripButton).Checked)
     End Sub
+
     Private Function Dataset() As DataSet
         Return SoldeTec.Application.ActiveDocument.DataObject.GetDataSet()
     End Function
@@ -155,7 +165,7 @@ Public Class ControlFormsTests
     <Fact>
     Public Sub DroppingAClient_CreatesAContractWithItsDefaultsAndOpensIt()
         Open()
-        Member(Of ToolStripDropDownButton)(main, "ToolStripDropDownButton1").DropDownItems(2).PerformClick()
+        Click(Users()(2))
         Assert.Equal(New String() {"You must drag in a Client"}, Drop(Panel(), "Treeview1_DragDrop", "0,CA1"))
         Assert.Equal(2, Dataset().Tables("Contracts2").Rows.Count)
 
@@ -165,7 +175,7 @@ Public Class ControlFormsTests
         Assert.Equal(7.5D, row("StandardHours"))
         Assert.Equal(Sunday, row("CurrentWeekEnd"))
         Assert.Contains("Northgate: Cover, No Job Description", NodeTexts())
-        Button("ToolStripButton6").PerformClick()
+        Click(Button("ToolStripButton6"))
         Assert.Equal("Admin", Query("SELECT Username FROM Contracts2 WHERE ContractId = @p0", row(0)).Rows(0)(0))
         Assert.Equal("New Contract set up", Query("SELECT Subject FROM LogItems WHERE ItemId = 'CL1'").Rows(0)(0))
     End Sub
@@ -178,9 +188,8 @@ Public Class ControlFormsTests
         SelectContract("C1")
         Dim seen = CloseDialogs(Sub() Member(Of MenuItem)(Panel(), "MenuItem1").PerformClick(),
             Function(f)
-                f.Controls.OfType(Of FlowLayoutPanel).SelectMany(Function(p) p.Controls.OfType(Of Panel)).
-                    Single(Function(p) p.Controls(0).Text = "EndDate").Controls.OfType(Of DateTimePicker).Single().Checked = False
-                f.Controls.OfType(Of FlowLayoutPanel).SelectMany(Function(p) p.Controls.OfType(Of Button)).Single(Function(b) b.Text = "OK").PerformClick()
+                Fields(Of Panel)(f).Single(Function(p) p.Controls.Count = 2 AndAlso p.Controls(0).Text = "EndDate").Controls.OfType(Of DateTimePicker).Single().Checked = False
+                Fields(Of Button)(f).Single(Function(b) b.Text = "OK").PerformClick()
                 Return DialogResult.OK
             End Function)
         Assert.Equal(New String() {"Contract - Northgate"}, seen)
@@ -201,9 +210,10 @@ Public Class ControlFormsTests
         Assert.Equal(0, Query("SELECT * FROM Contracts2 WHERE ContractId = 'C1'").Rows.Count)
         Assert.Equal("Admin", NodeTexts())
     End Sub
+
     Private Function OpenContract(id As String) As ListOperatives
         SelectContract(id)
-        Handle(Panel(), "TreeView1_DoubleClick", Nothing, EventArgs.Empty)
+        Assert.Empty(CloseDialogs(Sub() Handle(Panel(), "TreeView1_DoubleClick", Nothing, EventArgs.Empty)))
         Application.DoEvents()
         Return DirectCast(Pages().Cast(Of TabPage).Single(Function(p) p.Text = id).Tag, ListOperatives)
     End Function
@@ -246,10 +256,10 @@ Public Class ControlFormsTests
         Assert.Equal({CObj(Sunday), "C1", 9.5D, 0D, True, CObj(Sunday.AddDays(30))}, {copied("WeekEnding"), copied("ContractId"), copied("BasicPay"), copied("BasicHours"), copied("Mon"), copied("EndDate")})
         Assert.Equal(Sunday, Dataset().Tables("Contracts2").Rows.Find("C1")("CurrentWeekEnd"))
         ' Last week already has its bookings: they are shown as they are.
-        Button("ToolStripButton1").PerformClick()
+        Click(Button("ToolStripButton1"))
         Assert.Equal(5, Shown(bookings, "Id").Length)
         Assert.Contains("B1", Shown(bookings, "Id"))
-        Button("ToolStripButton6").PerformClick()
+        Click(Button("ToolStripButton6"))
         Assert.Equal(2, Query("SELECT * FROM OperativesTime WHERE ContractId = 'C1' AND WeekEnding = @p0", Sunday).Rows.Count)
     End Sub
 
@@ -268,7 +278,7 @@ Public Class ControlFormsTests
         Dim grid = Member(Of DataGridView)(bookings, "DataGridView1")
         grid.CurrentCell = grid.Rows(2).Cells("OperativeName")
         CloseDialogs(Sub() Handle(bookings, "DataGridView1_DoubleClick", Nothing, EventArgs.Empty), EditField("OperativeName", "Relief cover"))
-        Button("ToolStripButton6").PerformClick()
+        Click(Button("ToolStripButton6"))
         Assert.Equal({"Dan Hughes", "Op CA9", "Relief cover"}, Query("SELECT OperativeName FROM OperativesTime WHERE WeekEnding = @p0 ORDER BY OperativeName", Sunday).Rows.Cast(Of DataRow).Select(Function(r) r(0)).ToArray())
         Assert.Equal({"Contracted to Northgate. Job: Cover", "Dan Hughes assigned to Job: Cover"}, Query("SELECT Subject FROM LogItems ORDER BY Type").Rows.Cast(Of DataRow).Select(Function(r) r(0)).ToArray())
     End Sub
@@ -292,7 +302,7 @@ Public Class ControlFormsTests
             End Function)
         Assert.Equal(New String() {"Enter Overtime 2 Pay/Charge"}, CloseDialogs(Sub() Member(Of ToolStripMenuItem)(bookings, "OverTimeRate2ToolStripMenuItem").PerformClick(), enter({12.5D, 18D})))
         CloseDialogs(Sub() Member(Of ToolStripMenuItem)(bookings, "BasicHoursToolStripMenuItem").PerformClick(), enter({37.5D}))
-        Member(Of ToolStripMenuItem)(bookings, "SetTicksOnSelectedToolStripMenuItem").PerformClick()
+        Click(Member(Of ToolStripMenuItem)(bookings, "SetTicksOnSelectedToolStripMenuItem"))
         Assert.Equal({"True", "True"}, Shown(bookings, "Sun"))
         Dim status As New List(Of String)
         Dim listen As SoldeTec.Application.StringEventHandler = Sub(s, e) status.Add(e.Data)
@@ -308,14 +318,14 @@ Public Class ControlFormsTests
             Assert.Equal({12.5D, 18D, 37.5D, True, True}, row.ItemArray)
         Next
         grid.Rows(1).Selected = True
-        Member(Of ToolStripMenuItem)(bookings, "ClearTicksOnSelectedToolStripMenuItem").PerformClick()
+        Click(Member(Of ToolStripMenuItem)(bookings, "ClearTicksOnSelectedToolStripMenuItem"))
         Assert.Equal({"True", "False"}, Shown(bookings, "Mon"))
     End Sub
     Private Sub CloseTab(title As String)
         Dim leaf = Member(Of TabGroupLeaf)(main, "leaf2")
         leaf.TabPages(title).Selected = True
         Dim strip = leaf.TabControl.Controls.OfType(Of ToolStrip).Single()
-        strip.Items("Close").PerformClick()
+        Click(strip.Items("Close"))
     End Sub
 
     <Fact>
@@ -324,14 +334,14 @@ Public Class ControlFormsTests
         Booking("B2", "C2", "CA2", Sunday)
         Booking("B3", "C1", "CA3", Sunday.AddDays(-7))
         Open()
-        Button("ToolStripButton4").PerformClick()
+        Click(Button("ToolStripButton4"))
         Dim page = Pages()("Current Operatives")
         Dim grid = Member(Of DataGridView)(page.Tag, "DataGridView1")
         Dim names = Function() grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("OperativeName").Value & "@" & r.Cells("CompanyName").Value).ToArray()
         Assert.Equal({"Op CA1@Northgate"}, names())
-        Member(Of ToolStripDropDownButton)(main, "ToolStripDropDownButton1").DropDownItems(2).PerformClick()
+        Click(Users()(2))
         Assert.Equal({"Op CA1@Northgate", "Op CA2@Riverside"}, names())
-        Button("ToolStripButton1").PerformClick()
+        Click(Button("ToolStripButton1"))
         Assert.Equal({"Op CA3@Northgate"}, names())
 
         Dataset().Tables("Contracts2").Rows.Find("C1")("PurchaseRef") = "PO-9"
@@ -341,23 +351,23 @@ Public Class ControlFormsTests
         CloseTab("Current Operatives")
         Assert.Null(Pages()("Current Operatives"))
         Assert.True(DirectCast(page.Tag, Form).IsDisposed)
-        Assert.Empty(CloseDialogs(Sub() Member(Of ToolStripDropDownButton)(main, "ToolStripDropDownButton1").DropDownItems(0).PerformClick()))
+        Assert.Empty(CloseDialogs(Sub() Users()(0).PerformClick()))
     End Sub
 
     <Fact>
     Public Sub ContractsSummary_ListsTheUsersContractsByCompany_AndFollowsTheUser()
         Contract("C3", "Admin", "Acme", "Cleaning")
         Open()
-        Member(Of ToolStripMenuItem)(main, "ToolStripMenuItem1").PerformClick()
+        Click(Member(Of ToolStripMenuItem)(main, "ToolStripMenuItem1"))
         Dim summary = DirectCast(Pages()("Contracts Summary").Tag, ListContracts)
         Dim grid = Fields(Of DataGridView)(summary).Single()
         Dim rows = Function() grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("CompanyName").Value & "/" & r.Cells("Description").Value).ToArray()
         Assert.Equal({"Acme/Cleaning", "Northgate/Cover"}, rows())
-        Member(Of ToolStripDropDownButton)(main, "ToolStripDropDownButton1").DropDownItems(1).PerformClick()
+        Click(Users()(1))
         Assert.Equal({"Riverside/Groundworks"}, rows())
         CloseTab("Contracts Summary")
         Assert.True(summary.IsDisposed)
-        Assert.Empty(CloseDialogs(Sub() Member(Of ToolStripDropDownButton)(main, "ToolStripDropDownButton1").DropDownItems(2).PerformClick()))
+        Assert.Empty(CloseDialogs(Sub() Users()(2).PerformClick()))
     End Sub
 
     <Theory>
@@ -431,7 +441,7 @@ Public Class ControlFormsTests
         Dim log = Query("SELECT i.ItemId, i.Subject, i.Icon, d.Data FROM LogItems i JOIN LogData d ON d.LogDataId = i.LogDataId").Rows(0)
         Assert.Equal({"CA1", "Mobile Text sent", 4, "Start 8am" & vbCrLf & "07700 1"}, log.ItemArray)
 
-        Member(Of ToolStripMenuItem)(bookings, "ShowSelectedOperativesFormToolStripMenuItem").PerformClick()
+        Click(Member(Of ToolStripMenuItem)(bookings, "ShowSelectedOperativesFormToolStripMenuItem"))
         Dim contact = Application.OpenForms.OfType(Of RSHost.ContactWindow).Single()
         Assert.Equal("Contact: Op CA1", contact.Text)
         Assert.Contains(contact.Details.Items.Cast(Of ListViewItem), Function(i) i.Text = "DisplayName" AndAlso i.SubItems(1).Text = "Dan Hughes")
