@@ -1102,7 +1102,7 @@ Public Class ListOperatives
         Dim days As String() = New String() {"C", "D", "E", "F", "G", "H", "I", "J", "K", "L", "M", "N"}
         For Each r As String In days
             ws.Range(r & intDetails.ToString).Select()
-            ws.Range(r & intDetails.ToString).Formula = "=SUM(" & r & "13:" & r & (intDetails - 2).ToString
+            ws.Range(r & intDetails.ToString).Formula = "=SUM(" & r & "13:" & r & (intDetails - 2).ToString & ")"
         Next
         'Add the totals for the hours
         intDetails = 0
@@ -1209,7 +1209,7 @@ Public Class ListOperatives
         Dim days As String() = New String() {"D", "E", "F", "G", "H", "I", "J", "K", "L", "M", "Q", "R", "S", "T"}
         For Each w As String In days
             ws.Range(w & intDetails.ToString).Select()
-            ws.Range(w & intDetails.ToString).Formula = "=SUM(" & w & "13:" & w & (intDetails - 2).ToString
+            ws.Range(w & intDetails.ToString).Formula = "=SUM(" & w & "13:" & w & (intDetails - 2).ToString & ")"
         Next
         ' The certificate goes two rows below the totals, Signed two rows after that and Date
         ' three further. Totals on row 17 give rows 19, 21 and 24.

@@ -121,7 +121,7 @@ Public Class PrintForm
             sTemplate = SoldeTec.Application.FileServer.ToTempFile("Templates\ControlForms\" & templateFile)
             If sTemplate Is Nothing Then
                 MessageBox.Show("Template file not found")
-                Return False
+                Return 1001
             End If
 
             ' The temporary copy is registered for later deletion.
@@ -135,7 +135,7 @@ Public Class PrintForm
             ' Fill in the Header Information
 
             If wrdDoc.Fields.Count = 0 Then
-                Exit Function
+                Return 1001
             End If
 
             Dim fld As Word2000.Field
