@@ -1,5 +1,5 @@
 // The host stand-in's main window: a menu of Application.MainMenuItems and a status bar that shows
-// Application.ShowStatus.
+// Application.ShowStatus, and a Files menu that opens the file store window.
 using System;
 using System.Windows.Forms;
 
@@ -17,6 +17,7 @@ namespace RSHost
 			Height = 120;
 			var menu = new MenuStrip();
 			menu.Items.Add(AddInsMenu);
+			menu.Items.Add("Files", null, (s, e) => new FileStoreWindow(((HostSettings)SoldeTec.Application.Settings).FileStore).Show(this));
 			var statusBar = new StatusStrip();
 			statusBar.Items.Add(Status);
 			Controls.Add(menu);
