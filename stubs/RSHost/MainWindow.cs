@@ -1,5 +1,6 @@
-// The host stand-in's main window: a menu of Application.MainMenuItems, the contacts list (contacts
-// are dragged from it onto the add-ins) and a status bar that shows Application.ShowStatus.
+// The host stand-in's main window: a menu of Application.MainMenuItems, the contacts list and the
+// file store window (contacts and files are dragged from them onto the add-ins) and a status bar
+// that shows Application.ShowStatus.
 using System;
 using System.Windows.Forms;
 
@@ -18,6 +19,7 @@ namespace RSHost
 			var menu = new MenuStrip();
 			menu.Items.Add(AddInsMenu);
 			menu.Items.Add("Contacts", null, (s, e) => new ContactsExplorer().Show(this));
+			menu.Items.Add("Files", null, (s, e) => new FileStoreWindow(((HostSettings)SoldeTec.Application.Settings).FileStore).Show(this));
 			var statusBar = new StatusStrip();
 			statusBar.Items.Add(Status);
 			Controls.Add(menu);
