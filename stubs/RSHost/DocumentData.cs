@@ -1,7 +1,8 @@
 // Stand-in for the host's documents: the active Document that the host opens for an add-in whose
 // start class edits one (ControlForms' ControlMain), and its data object
 // (Application.ActiveDocument.DataObject): one shared DataSet of the document's tables, saved
-// through the data service, contact look-ups, log entries and the temporary files to delete.
+// through the data service, contact look-ups, log entries and the temporary files to delete. It is
+// also the data object of interviews that Factory.GetDataObject gives (006).
 using System;
 using System.Collections.Generic;
 using System.Data;

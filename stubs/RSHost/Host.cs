@@ -66,12 +66,12 @@ namespace RSHost
 
 		public object GetDataObject()
 		{
-			return new InterviewDataObject();
+			return new DocumentData(new[] { "Interviews" });
 		}
 
 		public Form GetNewInterview(object dataObject, string id)
 		{
-			return new InterviewDialog((InterviewDataObject)dataObject, id);
+			return new InterviewDialog((DocumentData)dataObject, id);
 		}
 
 		/// <summary>The host's quick text dialog for a mobile number (ShowDialog, GetText, Dispose).</summary>

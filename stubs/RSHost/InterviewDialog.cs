@@ -15,9 +15,9 @@ namespace RSHost
 		readonly DateTimePicker interviewDate = new DateTimePicker { Name = "InterviewDate", Format = DateTimePickerFormat.Custom, CustomFormat = "dd MMM yyyy HH:mm", ShowCheckBox = true, Width = 220 };
 		readonly CheckBox isFinal = new CheckBox { Name = "IsFinalInterview", Text = "Final interview", AutoSize = true };
 
-		public InterviewDialog(InterviewDataObject dataObject, string id)
+		public InterviewDialog(DocumentData dataObject, string id)
 		{
-			row = dataObject.GetDataset().Tables["Interviews"].Rows.Find(id);
+			row = dataObject.GetDataSet().Tables["Interviews"].Rows.Find(id);
 			Text = "Interview";
 			FormBorderStyle = FormBorderStyle.FixedDialog;
 			StartPosition = FormStartPosition.CenterParent;
