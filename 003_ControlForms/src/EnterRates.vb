@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Asks for a pay rate and a charge rate, or for basic hours when the title names hours; OK hands
-''' them back through PayRate, ChargeRate and BasicHours.
+''' them back through PayRate, ChargeRate and BasicHours, with two places after the point.
 ''' </summary>
 Public Class EnterRates
     Inherits System.Windows.Forms.Form
@@ -39,21 +39,26 @@ Public Class EnterRates
         fields.Controls.Add(box)
     End Sub
 
+    ''' <summary>A value with two places after the point, as the database holds money (16.5 is 16.50).</summary>
+    Private Shared Function TwoPlaces(ByVal value As Decimal) As Decimal
+        Return Decimal.Round(value, 2) + 0.00D
+    End Function
+
     Public ReadOnly Property PayRate As Decimal
         Get
-            Return payBox.Value
+            Return TwoPlaces(payBox.Value)
         End Get
     End Property
 
     Public ReadOnly Property ChargeRate As Decimal
         Get
-            Return chargeBox.Value
+            Return TwoPlaces(chargeBox.Value)
         End Get
     End Property
 
     Public ReadOnly Property BasicHours As Decimal
         Get
-            Return hoursBox.Value
+            Return TwoPlaces(hoursBox.Value)
         End Get
     End Property
 

@@ -137,6 +137,22 @@ Public Class ControlFormsOfficeTests
     End Sub
 
     <Fact>
+    Public Sub RatesSetOnTheBookingsTabPrintWithTwoDecimals()
+        Booking("B1", "C1", "Op 1")
+        Open()
+        Dim tab = OpenTab("C1")
+        Member(Of DataGridView)(tab, "DataGridView1").Rows(0).Selected = True
+        CloseDialogs(Sub() Member(Of ToolStripMenuItem)(tab, "BasicRateToolStripMenuItem").PerformClick(),
+                     Function(f)
+                         Member(Of NumericUpDown)(f, "payBox").Value = 11D
+                         Member(Of NumericUpDown)(f, "chargeBox").Value = 16.5D
+                         Return DialogResult.OK
+                     End Function)
+        Assert.Empty(CloseDialogs(Sub() Choose(Member(Of ContextMenu)(tab, "ContextMenu2"), "Timesheet.doc")))
+        Assert.Contains("Charge: 16.50" & vbLf, NewDocuments().Single())
+    End Sub
+
+    <Fact>
     Public Sub DroppedLetterIsFilledFromTheSelectedBooking()
         Booking("B1", "C1", "Ann Lee")
         Booking("B2", "C1", "Dan Hughes", startDate:=Sunday.AddDays(-6), endDate:=Sunday.AddDays(14))
