@@ -224,6 +224,11 @@ Public Class TaldalioReport
                         End With
                     End If
                 End If
+                If Not row.IsNull("BillableSalary") Then
+                    rec.Salary = row.Item("BillableSalary")
+                Else
+                    rec.Salary = 0
+                End If
                 If Not row.IsNull("InvoiceTotal") Then
                     rec.InvoiceTotal = row.Item("InvoiceTotal")
                 Else

@@ -107,6 +107,7 @@ Public Class VacanciesSummaryTests
             Assert.False(form.RibbonPageGroup4.Visible)
             Assert.True(form.RibbonPageGroup6.Visible)
             Assert.Equal({"A1"}, Cells(form, "JobNumber"))
+            Assert.Equal(32000D, CDec(form.DataGridView1.Rows(0).Cells("Salary").Value))
             form.BarCheckItem5.Checked = True
             Assert.Equal({"B1", "A1"}, Cells(form, "JobNumber"))
             form.BarCheckItem4.Checked = False
