@@ -1,7 +1,8 @@
 // Replacement of the host's data web service (RSDBService1): the members the add-ins call, running
 // their SQL on MariaDB through MySqlConnector. Where SQL Server and MariaDB read the same SQL
 // differently it does what SQL Server would: 'True'/'False' literals are 1/0 and a literal such as
-// '1 jan 2000' or '15 Dec 2026 10:30' is that date.
+// '1 jan 2000' or '15 Dec 2026 10:30' is that date, and INFORMATION_SCHEMA views list the current
+// database only.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -34,8 +35,11 @@ namespace RSDBService1
 
 		static readonly Regex DateLiteral = new Regex(@"^\s*\d{1,2}\s+[A-Za-z]{3,9}\s+\d{4}(\s+\d{1,2}:\d{2}(:\d{2})?)?\s*$");
 
-		/// <summary>SQL as SQL Server reads it: 'True'/'False' literals become 1/0 and
-		/// day-month-name-year literals become ISO dates. Other text is left as written.</summary>
+		static readonly Regex InformationSchema = new Regex(@"\bINFORMATION_SCHEMA\.(\w+)", RegexOptions.IgnoreCase);
+
+		/// <summary>SQL as SQL Server reads it: 'True'/'False' literals become 1/0,
+		/// day-month-name-year literals become ISO dates and an INFORMATION_SCHEMA view holds the rows
+		/// of the current database (TABLE_SCHEMA = DATABASE()). Other text is left as written.</summary>
 		public static string ToMariaDb(string sql)
 		{
 			var result = new StringBuilder();
@@ -43,8 +47,8 @@ namespace RSDBService1
 			while (i < sql.Length)
 			{
 				int start = sql.IndexOf('\'', i);
-				if (start < 0) { result.Append(sql, i, sql.Length - i); break; }
-				result.Append(sql, i, start - i);
+				if (start < 0) { result.Append(InCurrentDatabase(sql.Substring(i))); break; }
+				result.Append(InCurrentDatabase(sql.Substring(i, start - i)));
 				int end = start + 1;
 				while (end < sql.Length && (sql[end] != '\'' || (end + 1 < sql.Length && sql[end + 1] == '\'')))
 					end += sql[end] == '\'' ? 2 : 1;
@@ -62,6 +66,11 @@ namespace RSDBService1
 				i = end + 1;
 			}
 			return result.ToString();
+		}
+
+		static string InCurrentDatabase(string text)
+		{
+			return InformationSchema.Replace(text, "(SELECT * FROM INFORMATION_SCHEMA.$1 WHERE TABLE_SCHEMA = DATABASE()) AS `$1`");
 		}
 
 		protected MySqlCommand Command(MySqlConnection connection, string sql)

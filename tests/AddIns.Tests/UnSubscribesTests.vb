@@ -46,6 +46,20 @@ Public Class UnSubscribesTests
     End Sub
 
     <Fact>
+    Public Sub OpeningOnADatabaseWithoutLogDataIdSaysItNeedsAnUpdateAndCloses()
+        ResetDatabase()
+        Exec("ALTER TABLE LogItems DROP COLUMN LogDataId")
+        Try
+            Start(NewSettings())
+            Dim form As New UnSubscribes.Form1
+            Assert.StartsWith("Your NW database needs an update", ShowForm(form).Single())
+            Assert.True(form.IsDisposed)
+        Finally
+            Exec("ALTER TABLE LogItems ADD COLUMN LogDataId VARCHAR(50)")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RunWithoutFileSaysNoData()
         ResetDatabase()
         Start(NewSettings())
