@@ -4,7 +4,9 @@
 using System;
 using System.Configuration;
 using System.Data;
+using System.Globalization;
 using System.IO;
+using System.Threading;
 using System.Windows.Forms;
 using RSDBService1;
 
@@ -160,10 +162,14 @@ namespace RSHost
 		static void Main(string[] args)
 		{
 			System.Windows.Forms.Application.EnableVisualStyles();
+			// The add-ins are written for the culture of the host's users (money in £, day-month dates).
+			var culture = new CultureInfo(ConfigurationManager.AppSettings["Culture"]);
+			Thread.CurrentThread.CurrentCulture = culture;
+			Thread.CurrentThread.CurrentUICulture = culture;
 			Setup(HostSettings.FromConfig());
 			var window = new MainWindow();
 			if (args.Length > 0)
-				window.Shown += (s, e) => StartAddIn(args[0], window);
+				window.Shown += (s, e) => window.AddIn = StartAddIn(args[0], window);
 			System.Windows.Forms.Application.Run(window);
 		}
 	}
