@@ -127,6 +127,14 @@ namespace SoldeTec
 
 		public static void Close(object source, ref System.EventArgs e)
 		{
+			DialogResultArgs query = new DialogResultArgs();
+			Tabs[0].Document.QueryClose(source, ref query);
+			if (query.Cancel)
+			{
+				e = System.EventArgs.Empty;
+				return;
+			}
+			Tabs[0].Close();
 			e = new BooleanArgs(true, string.Empty);
 		}
 		

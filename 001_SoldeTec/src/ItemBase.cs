@@ -321,7 +321,13 @@ namespace SoldeTec
 			get { return _Document; }
 			set
 			{
+				_Document.OnChange -= new ItemChangeHandler( Document_OnChange );
+				_Document.OnShow -= new ItemShowHandler( Document_OnShow );
+				_Document.OnQueryClose -= new ItemQueryCloseHandler(_Document_OnQueryClose);
 				_Document = value;
+				_Document.OnChange += new ItemChangeHandler( Document_OnChange );
+				_Document.OnShow += new ItemShowHandler( Document_OnShow );
+				_Document.OnQueryClose += new ItemQueryCloseHandler(_Document_OnQueryClose);
 				IsDirty = true;
 			}
 		}

@@ -18,6 +18,7 @@ namespace SoldeTec
 
 		new public void Remove(MainMenuItem MainMenuItem)
 		{
+			MainMenuItem.OnClick -= new MainMenuItemClickHandler(MainMenuItem_OnClick);
 			base.Remove(MainMenuItem);
 		}
 

@@ -19,6 +19,7 @@ namespace SoldeTec
 
 		new public void Remove(MenuItem MenuItem)
 		{
+			MenuItem.OnClick -= new MenuItemClickHandler(MenuItem_OnClick);
 			base.Remove(MenuItem);
 		}
 

@@ -18,6 +18,7 @@ namespace SoldeTec
 
 		new public void Remove(ToolBarItem ToolBarItem)
 		{
+			ToolBarItem.OnClick -= new ToolBarItemClickHandler(ToolBarItem_OnClick);
 			base.Remove(ToolBarItem);
 		}
 

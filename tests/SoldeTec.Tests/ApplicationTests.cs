@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.Threading.Tasks;
 using System.Windows.Forms;
 using SoldeTec;
 using Xunit;
@@ -102,6 +103,34 @@ namespace SoldeTec.Tests
 				App.OnDelete -= deleted;
 				App.OnShowStatus -= status;
 				App.OnNew -= created;
+			}
+		}
+
+		[Fact]
+		public void CloseClosesEachTabAndStopsAtADirtyOne()
+		{
+			int closed = 0;
+			EventHandler onClose = (s, e) => closed++;
+			App.OnClose += onClose;
+			var clean = App.Tabs.New("Clean", App.Documents.New("Clean", "Contracts2", "1"));
+			var dirty = App.Tabs.New("Dirty", App.Documents.New("Dirty", "Contracts2", "2"));
+			try
+			{
+				App.Tabs.Add(clean);
+				App.Tabs.Add(dirty);
+				dirty.IsDirty = true;
+				Assert.True(Task.Run(() => App.Close()).Wait(5000));
+				Assert.Equal(new[] { dirty }, App.Tabs.Cast<Tab>());
+				Assert.Equal(0, closed);
+				dirty.IsDirty = false;
+				Assert.True(Task.Run(() => App.Close()).Wait(5000));
+				Assert.Empty(App.Tabs);
+				Assert.Equal(1, closed);
+			}
+			finally
+			{
+				App.OnClose -= onClose;
+				App.Tabs.Clear();
 			}
 		}
 
