@@ -105,7 +105,7 @@ Public Class Form1
         Dim dt As DataTable = Nothing
 
 
-        ' The consultant is matched as a username prefix, so an empty value lists everyone. Quotes
+        ' The consultant is matched as the whole username, and an empty value lists everyone. Quotes
         ' are doubled so the name can sit inside the SQL literal. Rows whose end date equals the
         ' fixed value are kept whatever the range.
         Dim qry As String = String.Format("SELECT Contracts2.CompanyName as ClientCompany,  Contracts2.DisplayName AS Client, Contracts2.Description AS Job, Contacts.DisplayName as Operative, 
@@ -113,7 +113,7 @@ Public Class Form1
                                     OperativeId as ContactId 
                                     FROM Contracts2 INNER JOIN Contacts ON Contracts2.OperativeId = Contacts.ContactId
                                     where startdate>= '{0}' AND (endDate <= '{1}' OR endDate='1 jan 2000') AND contacts.descriptor=2 and Not Contacts.ContactStatus='gone perm' AND 
-                                    Contracts2.Username like '{2}%' 
+                                    (Contracts2.Username = '{2}' OR '{2}' = '') 
                                     order by CompanyName,StartDate", startd, endd, Replace(consultant, "'", "''"))
         Try
             dt = SoldeTec.Application.DataService.DataServer.SQLQuery(qry)
@@ -144,6 +144,8 @@ Public Class Form1
         Dim results As DataTable = GetData(currentConsultant)
         Me.BindingSource1.DataSource = results
         Me.DataGridView1.DataSource = Me.BindingSource1
+        ' A failed query has shown its message and left the grid without columns.
+        If results Is Nothing Then Exit Sub
         With Me.DataGridView1
             ' The columns are hidden again after every bind, because the grid builds them from the
             ' new table.

@@ -98,7 +98,22 @@ Public Class AssignmentsViewerTests
     End Sub
 
     <Fact>
-    Public Sub ConsultantChosenInTheUsersExplorerFiltersByNamePrefix()
+    Public Sub AFailedQueryShowsItsMessageAndNoListing()
+        TestHost.ResetDatabase()
+        TestHost.Start(TestHost.NewSettings())
+        TestHost.Exec("RENAME TABLE Contracts2 TO Contracts2Away")
+        Try
+            Using form As New AssignmentsViewer.Form1()
+                Assert.Contains("contracts2", TestHost.CloseDialogs(Sub() form.Show()).Single().ToLower())
+                Assert.Empty(Grid(form).Rows)
+            End Using
+        Finally
+            TestHost.Exec("RENAME TABLE Contracts2Away TO Contracts2")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConsultantChosenInTheUsersExplorerFiltersByName()
         TestHost.ResetDatabase()
         TestHost.Exec("INSERT INTO Users (UserId, Username, ShortUser) VALUES ('U1', 'Ann O''Neill', 'AO'), ('U2', 'Bob', 'BO')")
         AddContact("OP1", 2, "Available")
@@ -116,11 +131,11 @@ Public Class AssignmentsViewerTests
                     Return DialogResult.OK
                 End Function)
             Assert.Equal({"Users"}, pick("Ann O'Neill"))
-            Assert.Equal({"ann", "ann jr"}, Listed(form))
+            Assert.Equal({"ann"}, Listed(form))
             Assert.Equal("Ann O'Neill", page.Text)
             Assert.False(allConsultants.Checked)
             pick(Nothing)
-            Assert.Equal({"ann", "ann jr"}, Listed(form))
+            Assert.Equal({"ann"}, Listed(form))
             Assert.Equal("Ann O'Neill", page.Text)
             allConsultants.Checked = True
             Assert.Equal({"ann", "ann jr", "bob"}, Listed(form))
