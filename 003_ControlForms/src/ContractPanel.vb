@@ -124,7 +124,7 @@ Public Class ContractPanel
             End If
             treeparentnode.Nodes.Add(RSNode)
         Next
-        If TreeView1.GetNodeCount(False) > 10 Then
+        If TreeView1.GetNodeCount(True) > 10 Then
             TreeView1.CollapseAll()
         Else
             TreeView1.ExpandAll()
@@ -177,6 +177,7 @@ Public Class ContractPanel
         Return wkend
     End Function
     Private Sub OnDateSelected(ByVal dt As Date)
+        weekEnding = dt
         TextBox1.Text = dt.ToString("ddd dd MMM yyyy")
     End Sub
 
@@ -194,7 +195,7 @@ Public Class ContractPanel
     ''' brackets and quotes are doubled, so "o'b*" becomes "o''b[*]". Nothing gives "", which
     ''' matches all users.
     ''' </summary>
-    Private Function EscapeLikeValue(ByVal value As String) As String
+    Friend Shared Function EscapeLikeValue(ByVal value As String) As String
         If value Is Nothing Then Return ""
         Dim sb As New System.Text.StringBuilder
         For Each ch As Char In value

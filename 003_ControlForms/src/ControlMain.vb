@@ -167,7 +167,7 @@ Partial Public Class ControlMain
 
                         For Each row In dsData.Tables("OperativesTime").Rows()
                             If row.RowState <> DataRowState.Deleted Then
-                                If row(0) Is Nothing Then
+                                If IsDBNull(row(0)) Then
                                     ArrayHoldOperatives.Add(row)
                                 End If
                             End If
@@ -206,7 +206,7 @@ Partial Public Class ControlMain
 
                         For Each row In dsData.Tables("OperativesTime").Rows()
                             If row.RowState <> DataRowState.Deleted Then
-                                If row(0) Is Nothing Then
+                                If IsDBNull(row(0)) Then
                                     ArrayHoldOperatives.Add(row)
                                 End If
                             End If
@@ -350,7 +350,7 @@ Partial Public Class ControlMain
         End If
         Dim dv As New DataView(dsData.Tables("Contracts2"))
         dv.Sort = "CompanyName ASC"
-        dv.RowFilter = String.Format("Username LIKE '{0}*'", currentUser)
+        dv.RowFilter = String.Format("Username LIKE '{0}*'", ContractPanel.EscapeLikeValue(currentUser))
 
         Dim drv As DataRowView
         For Each drv In dv
@@ -401,7 +401,7 @@ Partial Public Class ControlMain
 
 
             Dim dv As New DataView(dsData.Tables("Contracts2"))
-            dv.RowFilter = String.Format("Username LIKE '{0}*'", currentUser)
+            dv.RowFilter = String.Format("Username LIKE '{0}*'", ContractPanel.EscapeLikeValue(currentUser))
             dv.Sort = "CompanyName ASC"
             Dim drv As DataRowView
             Dim dt As Date
@@ -595,7 +595,7 @@ Partial Public Class ControlMain
             dsData.Clear()
             dsData.Merge(SoldeTec.Application.DataService.DataServer.SelectFromTable("Contracts2", "ContractId LIKE '%'"))
             dsData.Merge(SoldeTec.Application.DataService.DataServer.SelectFromTable("OperativesTime", "ID LIKE '%'"))
-            SaveFileDialog1.InitialDirectory = "My Documents"
+            SaveFileDialog1.InitialDirectory = My.Computer.FileSystem.SpecialDirectories.MyDocuments
             SaveFileDialog1.AddExtension = True
             If SaveFileDialog1.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 fileName = SaveFileDialog1.FileName

@@ -109,7 +109,7 @@ Public Class CurrentOperatives
         Dim dvContracts As New DataView(dtContracts)
         dvContracts.Sort = "CompanyName ASC"
         ' This is a prefix match, so a user of "ab" also picks up contracts for "abc".
-        dvContracts.RowFilter = String.Format("Username LIKE '{0}*'", currentUser)
+        dvContracts.RowFilter = String.Format("Username LIKE '{0}*'", ContractPanel.EscapeLikeValue(currentUser))
 
         Dim drv As DataRowView
 
@@ -205,7 +205,7 @@ Public Class CurrentOperatives
         Try
             Dim dvContracts As New DataView(dsData.Tables("Contracts2"))
             dvContracts.Sort = "CompanyName ASC"
-            dvContracts.RowFilter = String.Format("Username LIKE '{0}*'", currentUser)
+            dvContracts.RowFilter = String.Format("Username LIKE '{0}*'", ContractPanel.EscapeLikeValue(currentUser))
 
             Dim drv As DataRowView
             For Each drv In dvContracts
@@ -251,7 +251,8 @@ Public Class CurrentOperatives
         oSheet = oBook.Sheets("sheet1")
         oSheet.Name = "Operatives Summary"
 
-        ' Alerts are switched off for the whole Excel session, not just this sheet.
+        ' Alerts are switched off while the sheet is filled, and on again at the end, so that closing
+        ' the workbook asks to save it.
         oExcel.DisplayAlerts = False
         oExcel.Visible = True
 
@@ -337,6 +338,7 @@ Public Class CurrentOperatives
             oSheet.Cells(6 + i, 11) = dr("CompanyName").ToString
             i = i + 1
         Next
+        oExcel.DisplayAlerts = True
 
     End Sub
 

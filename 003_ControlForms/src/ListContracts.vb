@@ -30,7 +30,7 @@ Public Class ListContracts
     End Sub
 
     Private Sub OnUserSelected(ByVal user As String)
-        dvContracts.RowFilter = String.Format("Username LIKE '{0}*'", user.Replace("'", "''"))
+        dvContracts.RowFilter = String.Format("Username LIKE '{0}*'", ContractPanel.EscapeLikeValue(user))
         Label1.Text = dvContracts.Count.ToString & " Contracts for " & If(user = "", "All Users", user)
     End Sub
 

@@ -39,6 +39,8 @@ Public Class ListOperatives
     Private Sub ListOperatives_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         RemoveHandler Controller.OnDateChanged, AddressOf OnDateSelected
         RemoveHandler Controller.OnOperativesInput, AddressOf OnOperativesInput
+        RemoveHandler Controller.OnSaveData, AddressOf Endedit
+        RemoveHandler dsData.Tables("OperativesTime").ColumnChanged, AddressOf OnColumnChanged
     End Sub
 
     Private Sub ListOperatives_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -304,7 +306,7 @@ Public Class ListOperatives
         ' Tick cells are committed as soon as they change, so a click reaches the row without the
         ' user leaving the cell.
         If DataGridView1.CurrentCell.ValueType Is GetType(System.Boolean) Then
-            DataGridView1.CommitEdit(DataGridViewDataErrorContexts.RowDeletion)
+            DataGridView1.CommitEdit(DataGridViewDataErrorContexts.Commit)
             DataGridView1.EndEdit()
         End If
     End Sub
@@ -636,7 +638,7 @@ Public Class ListOperatives
             ' Pulls every OperativesTime row of the contract, for all weeks, so earlier bookings
             ' can be found below. Merge without preserveChanges takes the server values for rows
             ' with a matching key, which is why pending edits are saved just before.
-            dsData.Merge(SoldeTec.Application.DataService.DataServer.SQLQuery(String.Format("Select * from OperativesTime where ContractId='{0}'", SqlText(Me.contractId))))
+            dsData.Tables("OperativesTime").Merge(SoldeTec.Application.DataService.DataServer.SQLQuery(String.Format("Select * from OperativesTime where ContractId='{0}'", SqlText(Me.contractId))))
 
             dvOperative = New DataView(dsData.Tables("OperativesTime"))
             'look for a record for the current week first and the previous week then the

@@ -57,6 +57,7 @@ Public Class PrintForm
                     MessageBox.Show("Data Service not available")
                     Return False
                 Catch ex As Exception
+                    MessageBox.Show("Print Module: " & ex.ToString)
                     Return False
                 Finally
                     Cursor.Current = Cursors.Default

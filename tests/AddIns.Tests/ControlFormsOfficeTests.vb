@@ -105,11 +105,12 @@ Public Class ControlFormsOfficeTests
     End Sub
 
     <Fact>
-    Public Sub ReportsMenuOpensATemplateWithoutFieldsOncePerContract()
+    Public Sub ReportsMenuOpensATemplateWithoutFieldsOncePerContract_AndAMissingTemplateStopsThePrint()
         Booking("B1", "C1", "Ann Lee")
         Open()
         Choose(Member(Of ContextMenu)(main, "ContextMenu2"), "Timesheet.xls")
         Assert.Single(NewDocuments())
+        Assert.Equal({"Template file not found"}, CloseDialogs(Sub() Assert.False(New PrintForm().Print("C1", Sunday, "Missing.doc"))))
     End Sub
 
     <Fact>

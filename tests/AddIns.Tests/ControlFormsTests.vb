@@ -175,6 +175,10 @@ Public Class ControlFormsTests
         Assert.Equal(7.5D, row("StandardHours"))
         Assert.Equal(Sunday, row("CurrentWeekEnd"))
         Assert.Contains("Northgate: Cover, No Job Description", NodeTexts())
+        ' The week picked on the calendar is the next new contract's week.
+        Handle(Panel(), "MonthCalendar1_DateSelected", Nothing, New DateRangeEventArgs(Sunday.AddDays(7), Sunday.AddDays(7)))
+        Drop(Panel(), "Treeview1_DragDrop", "0,CL1")
+        Assert.Equal({CObj(Sunday), Sunday.AddDays(7)}, Dataset().Tables("Contracts2").Select("ClientId = 'CL1' AND ContractId NOT IN ('C1', 'C2')", "CurrentWeekEnd").Select(Function(r) r("CurrentWeekEnd")).ToArray())
         Click(Button("ToolStripButton6"))
         Assert.Equal("Admin", Query("SELECT Username FROM Contracts2 WHERE ContractId = @p0", row(0)).Rows(0)(0))
         Assert.Equal("New Contract set up", Query("SELECT Subject FROM LogItems WHERE ItemId = 'CL1'").Rows(0)(0))
