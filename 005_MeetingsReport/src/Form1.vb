@@ -273,7 +273,9 @@ Public Class Form1
             Next
 
             If userSelection < 2 Then
-                ' This drops the trailing " OR " (4 characters) left after the last user.
+                ' This drops the trailing " OR " (4 characters) left after the last user. With no
+                ' such user, the filter matches no meeting.
+                If sb.Length = 0 Then sb.Append("1 = 0 OR ")
                 sb.Length -= 4
                 user = "(" & sb.ToString & ")"
             Else

@@ -99,6 +99,20 @@ Public Class MeetingsReportTests
     End Sub
 
     <Fact>
+    Public Sub SuspendedWithNobodySuspendedListsNoOneAndConsultantsStillWork()
+        Using form = Open()
+            TestHost.Exec("UPDATE Users SET Suspended = 0")
+            TestHost.Start(TestHost.NewSettings())
+            Assert.Empty(TestHost.CloseDialogs(Sub() form.BarCheckItem3.Checked = True))
+            Assert.Empty(Listed(form.BarEditItem2))
+            Assert.Empty(Report(form))
+            form.BarCheckItem2.Checked = True
+            form.BarEditItem2.EditValue = "Zoe Pike"
+            Assert.Equal({"m3"}, Texts(form))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PickingATeamOrAConsultantListsTheirMeetings()
         Using form = Open()
             form.BarEditItem2.EditValue = "Amy Brook"
