@@ -42,12 +42,13 @@ Public Class AddressList
             If dt.Rows.Count = 0 Then
                 MessageBox.Show("Your RS database needs an update to run this utility - Contact DrameNo on 01632 960 000")
                 Me.Close()
+                Exit Sub
             End If
 
             'Get All Contacts with valid email address
             Cursor.Current = Cursors.WaitCursor
             ' Loaded once when the form is shown. Addresses already starting with "!" are
-            ' excluded, and Run does not refresh this table.
+            ' excluded, and Run marks the contacts it updates here instead of reloading.
             dtContacts = DataService.DataServer.SQLQuery("Select ContactId, Descriptor, DisplayName, LastName, Email, Newsletter From Contacts Where Descriptor <3 AND Email Not Like '!%'")
             Cursor.Current = Cursors.Default
 
@@ -119,7 +120,8 @@ Public Class AddressList
             Cursor.Current = Cursors.WaitCursor
 
             Using stream = File.Open(filename, FileMode.Open, FileAccess.Read)
-                Using reader As IExcelDataReader = ExcelReaderFactory.CreateReader(stream)
+                ' A .csv file takes the csv reader; the others are binary or OpenXml workbooks.
+                Using reader As IExcelDataReader = If(fileType.ToLower = ".csv", ExcelReaderFactory.CreateCsvReader(stream), ExcelReaderFactory.CreateReader(stream))
                     ' The first row gives the column names, and only the first sheet is used
                     ' later. Columns keep no Excel data type.
                     Me.dsInput = reader.AsDataSet(New ExcelDataSetConfiguration() With {
@@ -173,10 +175,9 @@ Public Class AddressList
                 ProgressBar1.PerformStep()
                 If (Not String.IsNullOrEmpty(dr(0).ToString.Trim)) Then
 
-                    ' LIKE with a trailing * is a prefix match, so an input address also matches
-                    ' any stored address that begins with it. Quotes are doubled so the value
-                    ' stays inside the filter literal.
-                    Dim ds As DataRow() = dtContacts.Select(String.Format("Email LIKE '{0}*'", dr(0).ToString.Trim.Replace("'", "''")))
+                    ' The input address matches a stored address that is the same (in any case).
+                    ' Quotes are doubled so the value stays inside the filter literal.
+                    Dim ds As DataRow() = dtContacts.Select(String.Format("Email = '{0}'", dr(0).ToString.Trim.Replace("'", "''")))
                     Dim email As String
 
                     'Address not on database
@@ -194,8 +195,10 @@ Public Class AddressList
                             ' count, get logged or set Done.
                             If Not (ds(i)("Email").ToString.StartsWith("?") Or ds(i)("Email").ToString().StartsWith("!")) Then
                                 Dim ContactId As String = ds(i)(0)
-                                email = "!" + ds(i)("Email").ToString.Trim.Replace("'", "")
-                                DataService.Datasave.SQLNonQuery(String.Format("Update Contacts Set Email='{0}', Newsletter='False' Where ContactId='{1}'", email, ContactId))
+                                email = "!" + ds(i)("Email").ToString.Trim
+                                DataService.Datasave.SQLNonQuery(String.Format("Update Contacts Set Email='{0}', Newsletter='False' Where ContactId='{1}'", email.Replace("'", "''"), ContactId.Replace("'", "''")))
+                                ' The loaded contact is marked too, so a later run passes over it.
+                                ds(i)("Email") = email
 
                                 CreateLog(ds(i)(0), dr)
                                 ' Done becomes True only when at least one contact was updated for
@@ -215,6 +218,7 @@ Public Class AddressList
                                         ' Clearing the saved log rows keeps the next GetChanges
                                         ' from sending them again.
                                         dsData.Tables("LogItems").Clear()
+                                        dsData.Tables("LogData").Clear()
                                         batch = 0
                                     End If
                                 End If
@@ -259,9 +263,9 @@ Public Class AddressList
         dr1("HasLogData") = False
         dr1.EndEdit()
 
-        ' Column 2 of the input row is optional detail text. When present it goes into a LogData
-        ' row linked through LogDataId.
-        If String.IsNullOrEmpty(dr(2).ToString().Trim()) Then
+        ' Column 2 of the input row is optional detail text (a sheet of two columns has the Done
+        ' column there). When present it goes into a LogData row linked through LogDataId.
+        If dr.Table.Columns(2).ColumnName = "Done" OrElse String.IsNullOrEmpty(dr(2).ToString().Trim()) Then
 
             dr1("HasLogData") = False
             dr1.EndEdit()
@@ -308,13 +312,15 @@ Public Class AddressList
 
         Catch ex As Exception
             MessageBox.Show(ex.ToString())
+            Exit Sub
 
         Finally
             Cursor.Current = Cursors.Default
 
         End Try
 
-        ' The form closes even if the save failed, after the error is shown.
+        ' After a failed save the error is shown and the form stays open, so the log entries can be
+        ' saved again.
         Me.Close()
     End Sub
 

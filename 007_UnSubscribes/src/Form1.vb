@@ -45,6 +45,7 @@ Public Class Form1
             If dtTest.Rows.Count = 0 Then
                 MessageBox.Show("Your NW database needs an update to run this utility - Contact Northwind Support on 01632 960 000")
                 Me.Close()
+                Exit Sub
             End If
 
             ToolStripStatusLabel1.Text = "Reading all Contact details - please wait"
@@ -110,7 +111,8 @@ Public Class Form1
                 ' Auto-detect format, supports:
                 '  - Binary Excel files (2.0-2003 format)
                 '  - OpenXml Excel files (2007 format)
-                Using reader = ExcelReaderFactory.CreateReader(stream)
+                ' A .csv file takes the csv reader.
+                Using reader = If(fileType.ToLower = ".csv", ExcelReaderFactory.CreateCsvReader(stream), ExcelReaderFactory.CreateReader(stream))
                     ' The first sheet row becomes the column names. Only Tables(0) is used later.
                     Me.dsInput = reader.AsDataSet(New ExcelDataSetConfiguration() With {
                                    .UseColumnDataType = False,
@@ -163,8 +165,10 @@ Public Class Form1
                 If String.IsNullOrEmpty(dr.Item(0).ToString.Trim) = True Then
                     Continue For
                 End If
+                ' A row done by an earlier run is not done again.
+                If dr("Done") = True Then Continue For
 
-                Dim CMilestones() As DataRow = dtContacts.Select(String.Format("Email LIKE '{0}*'", dr.Item(0).ToString.Trim.Replace("'", "''")))
+                Dim CMilestones() As DataRow = dtContacts.Select(String.Format("Email = '{0}'", dr.Item(0).ToString.Trim.Replace("'", "''")))
                 If CMilestones.Length <> 0 Then
                     Dim Rows As Integer = CMilestones.Length()
                     Dim ContactId As String
@@ -182,8 +186,10 @@ Public Class Form1
                         End If
                         ContactId = CMilestones(x).Item(0)
                         If CheckBox1.Checked = True Then
-                            EmailAddress = "!" + CMilestones(x).Item("Email").ToString.Trim.Replace("'", "")
-                            sqlEmail = String.Format(", Email='{0}'", EmailAddress)
+                            EmailAddress = "!" + CMilestones(x).Item("Email").ToString.Trim
+                            sqlEmail = String.Format(", Email='{0}'", EmailAddress.Replace("'", "''"))
+                            ' The loaded contact is marked too, so a later run passes over it.
+                            CMilestones(x).Item("Email") = EmailAddress
                         End If
 
 
@@ -239,8 +245,9 @@ Public Class Form1
         dd1.Item("HasLogData") = False
         dd1.EndEdit()
 
-        ' Blank notes produce no LogData row, and HasLogData stays False.
-        If String.IsNullOrEmpty(dr.Item(2).ToString.Trim) = True Then
+        ' Blank notes produce no LogData row, and HasLogData stays False. A sheet of two columns has
+        ' the Done column in column 2, and no notes.
+        If dr.Table.Columns(2).ColumnName = "Done" OrElse String.IsNullOrEmpty(dr.Item(2).ToString.Trim) = True Then
             dd1.Item("HasLogData") = False
             dd1.EndEdit()
         Else
@@ -274,12 +281,13 @@ Public Class Form1
             Cursor.Current = Cursors.WaitCursor
 
             Cursor.Current = Cursors.WaitCursor
-            ' Nothing is saved when no log rows were added. The form closes even if the save
-            ' fails.
+            ' Nothing is saved when no log rows were added. After a failed save the error is shown
+            ' and the form stays open, so the log rows can be saved again.
             If dsData.HasChanges() Then SoldeTec.Application.DataService.Datasave.SaveData(dsData.GetChanges)
 
         Catch ex As Exception
             MessageBox.Show(ex.ToString)
+            Exit Sub
         Finally
             Cursor.Current = Cursors.Default
         End Try

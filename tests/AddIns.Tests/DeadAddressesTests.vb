@@ -26,6 +26,13 @@ Public MustInherit Class MailingListTests
         Return path
     End Function
 
+    ''' <summary>Writes a .csv file of the lines given; returns its path.</summary>
+    Protected Shared Function Csv(ParamArray lines As String()) As String
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".csv")
+        File.WriteAllLines(path, lines)
+        Return path
+    End Function
+
     ''' <summary>Shows the form as the host does and lets its Shown handler run; returns the dialogs seen.</summary>
     Protected Shared Function ShowForm(form As Form) As List(Of String)
         Return CloseDialogs(Sub()
@@ -102,22 +109,22 @@ Public Class DeadAddressesTests
     End Sub
 
     <Fact>
-    Public Sub RunMarksLiveContactsDeadFromPrefixAndLogsThemOnSave()
+    Public Sub RunMarksLiveContactsDeadAndLogsThemOnSave()
         ResetDatabase()
         AddContact("C1", "ann@x.com")
-        AddContact("C2", "ann@y.org", 1)
+        AddContact("C2", "Ann@X.com", 1)
         AddContact("C3", "bob@x.com")
         AddContact("C4", "?cat@x.com")
         AddContact("C5", "!dan@x.com")
         AddContact("C6", "ann@z.com", 99)
         Start(NewSettings())
         Using form = NewForm()
-            Assert.Equal({FileDialogTitle}, LoadFile(form, Spreadsheet({"Address", "Reason", "Note"}, {"ann@", "Bounced", "Box closed"}, {"bob@x.com", New String("r"c, 600), " "},
+            Assert.Equal({FileDialogTitle}, LoadFile(form, Spreadsheet({"Address", "Reason", "Note"}, {"ann@x.com", "Bounced", "Box closed"}, {"bob@x.com", New String("r"c, 600), " "},
                                                    {"?cat@x.com", "Gone", "n"}, {"!dan@x.com", "Gone", "n"})))
             Assert.Empty(Click(form, "Button4"))
             Assert.Equal("Completed: 3 Contacts updated", Status(form))
             Assert.Equal({True, True, False, False}, Done(form))
-            Assert.Equal(New Dictionary(Of String, String) From {{"C1", "!ann@x.com 0 2"}, {"C2", "!ann@y.org 0 1"}, {"C3", "!bob@x.com 0 2"},
+            Assert.Equal(New Dictionary(Of String, String) From {{"C1", "!ann@x.com 0 2"}, {"C2", "!Ann@X.com 0 1"}, {"C3", "!bob@x.com 0 2"},
                          {"C4", "?cat@x.com 1 2"}, {"C5", "!dan@x.com 1 2"}, {"C6", "ann@z.com 1 99"}}, Emails())
             Assert.Equal(0, Query("SELECT * FROM LogItems").Rows.Count)
             Assert.Empty(Click(form, "Button1"))
@@ -125,7 +132,7 @@ Public Class DeadAddressesTests
         End Using
         Dim logs = Query("SELECT i.ItemId, i.Subject, i.HasLogData, d.Data FROM LogItems i LEFT JOIN LogData d ON d.LogDataId = i.LogDataId ORDER BY i.ItemId")
         Assert.Equal({"C1", "C2", "C3"}, logs.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
-        Assert.Equal("E-Mail address ann@ is not available." & Environment.NewLine & "Reason: Bounced", logs.Rows(0)(1))
+        Assert.Equal("E-Mail address ann@x.com is not available." & Environment.NewLine & "Reason: Bounced", logs.Rows(0)(1))
         Assert.Equal({True, True, False}, logs.Rows.Cast(Of DataRow).Select(Function(r) CBool(r(2))))
         Assert.Equal({"Box closed", "Box closed", ""}, logs.Rows.Cast(Of DataRow).Select(Function(r) r(3).ToString))
         Assert.Equal(500, logs.Rows(2)(1).ToString.Length)
@@ -138,13 +145,30 @@ Public Class DeadAddressesTests
         Exec("INSERT INTO Contacts (ContactId, Descriptor, Email, Newsletter) SELECT CONCAT('B', seq), 2, CONCAT('b', seq, '@x.com'), 1 FROM seq_1_to_101")
         Start(NewSettings())
         Using form = NewForm()
-            Assert.Equal({FileDialogTitle}, LoadFile(form, Spreadsheet({"Address", "Reason", "Note"}, {"b", "Bounced", "note"})))
+            Dim rows = Enumerable.Range(1, 101).Select(Function(n) New String() {"b" & n & "@x.com", "Bounced", "note"})
+            Assert.Equal({FileDialogTitle}, LoadFile(form, Spreadsheet({New String() {"Address", "Reason", "Note"}}.Concat(rows).ToArray())))
             Assert.Empty(Click(form, "Button4"))
             Assert.Equal("Completed: 101 Contacts updated", Status(form))
             Assert.Equal(100, Query("SELECT * FROM LogItems").Rows.Count)
             Assert.Empty(Click(form, "Button1"))
         End Using
         Assert.Equal(101, Query("SELECT * FROM LogItems i JOIN LogData d ON d.LogDataId = i.LogDataId").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ACsvOfAddressAndReasonOnlyLoadsAndLogsNoNote()
+        ResetDatabase()
+        AddContact("C1", "ann@x.com")
+        Start(NewSettings())
+        Using form = NewForm()
+            Assert.Equal({FileDialogTitle}, LoadFile(form, Csv("Address,Reason", "ann@x.com,Bounced")))
+            Assert.Empty(Click(form, "Button4"))
+            Assert.Equal({True}, Done(form))
+            Assert.Empty(Click(form, "Button1"))
+        End Using
+        Assert.Equal("!ann@x.com 0 2", Emails()("C1"))
+        Assert.False(CBool(Query("SELECT HasLogData FROM LogItems").Rows.Cast(Of DataRow).Single()(0)))
+        Assert.Equal(0, Query("SELECT * FROM LogData").Rows.Count)
     End Sub
 
     <Fact>

@@ -11,15 +11,16 @@ Public Class UnSubscribesTests
     Public Sub RunTurnsNewsletterOffAndLogsOnSave()
         ResetDatabase()
         AddContact("C1", "ann@x.com")
-        AddContact("C2", "ann@y.org", 1)
+        AddContact("C2", "Ann@X.com", 1)
         AddContact("C3", "bob@x.com")
+        AddContact("C4", "ann@x.com.au")
         Start(NewSettings())
         Using form = NewForm()
-            Assert.Equal({FileDialogTitle}, LoadFile(form, Spreadsheet({"Address", "Reason", "Note"}, {"ann@", "Unsubscribed", "By phone"}, {"bob@x.com", "Unsubscribed", ""}, {"zed@x.com", "Unsubscribed", ""})))
+            Assert.Equal({FileDialogTitle}, LoadFile(form, Spreadsheet({"Address", "Reason", "Note"}, {"ann@x.com", "Unsubscribed", "By phone"}, {"bob@x.com", "Unsubscribed", ""}, {"zed@x.com", "Unsubscribed", ""})))
             Assert.Empty(Click(form, "Button4"))
             Assert.Equal("Completed: 3 Contacts updated", Status(form))
             Assert.Equal({True, True, False}, Done(form))
-            Assert.Equal(New Dictionary(Of String, String) From {{"C1", "ann@x.com 0 2"}, {"C2", "ann@y.org 0 1"}, {"C3", "bob@x.com 0 2"}}, Emails())
+            Assert.Equal(New Dictionary(Of String, String) From {{"C1", "ann@x.com 0 2"}, {"C2", "Ann@X.com 0 1"}, {"C3", "bob@x.com 0 2"}, {"C4", "ann@x.com.au 1 2"}}, Emails())
             Assert.Empty(Click(form, "Button1"))
         End Using
         Dim logs = Query("SELECT i.ItemId, i.Subject, i.HasLogData, d.Data FROM LogItems i LEFT JOIN LogData d ON d.LogDataId = i.LogDataId ORDER BY i.ItemId")
@@ -43,6 +44,22 @@ Public Class UnSubscribesTests
             Assert.Equal("Completed: 1 Contacts updated", Status(form))
             Assert.Equal(New Dictionary(Of String, String) From {{"C1", "!ann@x.com 0 2"}, {"C2", "?ann@x.com 1 2"}, {"C3", "!bob@x.com 1 2"}}, Emails())
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ACsvOfAddressAndReasonOnlyLoadsAndLogsNoNote()
+        ResetDatabase()
+        AddContact("C1", "ann@x.com")
+        Start(NewSettings())
+        Using form = NewForm()
+            Assert.Equal({FileDialogTitle}, LoadFile(form, Csv("Address,Reason", "ann@x.com,Unsubscribed")))
+            Assert.Empty(Click(form, "Button4"))
+            Assert.Equal({True}, Done(form))
+            Assert.Empty(Click(form, "Button1"))
+        End Using
+        Assert.Equal("ann@x.com 0 2", Emails()("C1"))
+        Assert.False(CBool(Query("SELECT HasLogData FROM LogItems").Rows.Cast(Of DataRow).Single()(0)))
+        Assert.Equal(0, Query("SELECT * FROM LogData").Rows.Count)
     End Sub
 
     <Fact>
