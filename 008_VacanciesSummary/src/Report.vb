@@ -224,8 +224,8 @@ Public Class Report
                 vacancy.PaymentTerms = dr.Item("PaymentTerms")
                 vacancy.Candidate = dr.Item("CandidateName").ToString
                 vacancy.Discipline = dr.Item("Discipline").ToString
-                ' A null placement date or start date becomes a 1 Jan 2000 placeholder, and the
-                ' day counts below are worked out from that placeholder.
+                ' A null placement date or start date becomes a 1 Jan 2000 placeholder. The notice
+                ' period below is worked out from it; the time to hire stays 0 without a placement date.
                 If dr.IsNull("DatePlaced") Then
                     dr.Item("DatePlaced") = New Date(2000, 1, 1)
                 End If
@@ -261,7 +261,7 @@ Public Class Report
                     difference = vacancy.StartDate.Subtract(vacancy.DatePlaced)
                     vacancy.NoticePeriod = difference.Days
                 End If
-                If IsDate(vacancy.StartDate) Then
+                If vacancy.DatePlaced <> New Date(2000, 1, 1) Then
                     Dim difference1 As TimeSpan
                     ' Time to hire is in whole days from vacancy registration to placement.
                     difference1 = vacancy.DatePlaced.Subtract(vacancy.RegDate)

@@ -180,7 +180,7 @@ Public Class TaldalioReport
                     .Discipline = row("Discipline").ToString
                     ' DBNull cannot be assigned to a DateTime property, so a fixed placeholder
                     ' date is written into the row first. That placeholder then shows in the
-                    ' output and feeds TimeToHire.
+                    ' output, and TimeToHire stays 0 for it.
                     If row.IsNull("DatePlaced") Then
                         row("DatePlaced") = New DateTime(2000, 1, 1)
                     End If
@@ -234,7 +234,7 @@ Public Class TaldalioReport
                 Else
                     rec.InvoiceTotal = 0
                 End If
-                If IsDate(rec.StartDate) Then
+                If rec.DatePlaced <> New DateTime(2000, 1, 1) Then
                     ' The difference is in whole and fractional days and is stored in an Integer
                     ' property. For example, 10.5 days becomes 10, because CInt rounds halves to
                     ' the even number.
