@@ -117,12 +117,14 @@ namespace SoldeTec
 
 		public static void SetReminder(object source, ref RSItemArgs e)
 		{
-			OnSetReminder(source, ref e);
+			if (OnSetReminder != null)
+				OnSetReminder(source, ref e);
 		}
 
 		public static void ItemSaved(object source, ref RSItemArgs e)
 		{
-			OnItemSaved(source, ref e);
+			if (OnItemSaved != null)
+				OnItemSaved(source, ref e);
 		}
 
 		public static void Close(object source, ref System.EventArgs e)

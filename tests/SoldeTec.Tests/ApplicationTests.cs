@@ -95,6 +95,10 @@ namespace SoldeTec.Tests
 				}
 				App.ShowStatus(this, "Ready");
 				App.New(this, EventArgs.Empty);
+				// With no add-in listening, the host's reminder and saved-item calls reach no one.
+				var saved = new RSItemArgs("n", "Contact", "7", 1);
+				App.SetReminder(this, ref saved);
+				App.ItemSaved(this, ref saved);
 				Assert.Equal(new[] { "open 7", "delete 7", "status Ready", "new" }, seen);
 			}
 			finally
