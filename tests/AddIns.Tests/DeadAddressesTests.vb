@@ -26,12 +26,19 @@ Public MustInherit Class MailingListTests
         Return path
     End Function
 
-    ''' <summary>Writes a .csv file of the lines given; returns its path.</summary>
-    Protected Shared Function Csv(ParamArray lines As String()) As String
+    ''' <summary>Loads a .csv of address and reason only (contact C1's address), runs it and saves:
+    ''' the row is done, C1 reads as expected and its log entry has no note.</summary>
+    Protected Shared Sub RunACsvOfAddressAndReason(form As Form, expected As String)
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".csv")
-        File.WriteAllLines(path, lines)
-        Return path
-    End Function
+        File.WriteAllLines(path, {"Address,Reason", "ann@x.com,Gone"})
+        Assert.Equal({FileDialogTitle}, LoadFile(form, path))
+        Assert.Empty(Click(form, "Button4"))
+        Assert.Equal({True}, Done(form))
+        Assert.Empty(Click(form, "Button1"))
+        Assert.Equal(expected, Emails()("C1"))
+        Assert.False(CBool(Query("SELECT HasLogData FROM LogItems").Rows.Cast(Of DataRow).Single()(0)))
+        Assert.Equal(0, Query("SELECT * FROM LogData").Rows.Count)
+    End Sub
 
     ''' <summary>Shows the form as the host does and lets its Shown handler run; returns the dialogs seen.</summary>
     Protected Shared Function ShowForm(form As Form) As List(Of String)
@@ -161,14 +168,8 @@ Public Class DeadAddressesTests
         AddContact("C1", "ann@x.com")
         Start(NewSettings())
         Using form = NewForm()
-            Assert.Equal({FileDialogTitle}, LoadFile(form, Csv("Address,Reason", "ann@x.com,Bounced")))
-            Assert.Empty(Click(form, "Button4"))
-            Assert.Equal({True}, Done(form))
-            Assert.Empty(Click(form, "Button1"))
+            RunACsvOfAddressAndReason(form, "!ann@x.com 0 2")
         End Using
-        Assert.Equal("!ann@x.com 0 2", Emails()("C1"))
-        Assert.False(CBool(Query("SELECT HasLogData FROM LogItems").Rows.Cast(Of DataRow).Single()(0)))
-        Assert.Equal(0, Query("SELECT * FROM LogData").Rows.Count)
     End Sub
 
     <Fact>

@@ -52,14 +52,8 @@ Public Class UnSubscribesTests
         AddContact("C1", "ann@x.com")
         Start(NewSettings())
         Using form = NewForm()
-            Assert.Equal({FileDialogTitle}, LoadFile(form, Csv("Address,Reason", "ann@x.com,Unsubscribed")))
-            Assert.Empty(Click(form, "Button4"))
-            Assert.Equal({True}, Done(form))
-            Assert.Empty(Click(form, "Button1"))
+            RunACsvOfAddressAndReason(form, "ann@x.com 0 2")
         End Using
-        Assert.Equal("ann@x.com 0 2", Emails()("C1"))
-        Assert.False(CBool(Query("SELECT HasLogData FROM LogItems").Rows.Cast(Of DataRow).Single()(0)))
-        Assert.Equal(0, Query("SELECT * FROM LogData").Rows.Count)
     End Sub
 
     <Fact>
