@@ -3,12 +3,12 @@ using System;
 namespace SoldeTec {
 	// Editor document interface 
 	public interface IDocumentEditor : IDisposable {
-		// Устанавливает данные для документа
-		// data - Данные документа как байты
+		// Sets the document's data
+		// data - The document's data as bytes
 		void SetData(byte[] data);
 		
-		// Получите данные документа
-		// Returns: Данные документа как байты
+		// Gets the document's data
+		// Returns: The document's data as bytes
 		byte[] GetData();
 
 		// A link on tab which contains document
