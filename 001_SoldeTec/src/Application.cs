@@ -282,25 +282,25 @@ namespace SoldeTec
 
 		public static Explorer ActiveExplorer
 		{
-			get{Explorer explorer = Instance._Explorers.Selected; return explorer;}
+			get{return Instance._Explorers.Selected;}
 			set{Instance._Explorers.Selected = value;}
 		}
 
 		public static Inspector ActiveInspector
 		{
-			get{Inspector inspector = Instance._Inspectors.Selected; return inspector;}
+			get{return Instance._Inspectors.Selected;}
 			set{Instance._Inspectors.Selected = value;}
 		}
 		
 		public static Document ActiveDocument
 		{
-			get{Document item = Instance._Documents.Selected; return item;}
+			get{return Instance._Documents.Selected;}
 			set{Instance._Documents.Selected = value;}
 		}
 
 		public static Tab ActiveTab
 		{
-			get{Tab tab = Instance._Tabs.Selected; return tab;}
+			get{return Instance._Tabs.Selected;}
 			set{Instance._Tabs.Selected = value;}
 		}
 

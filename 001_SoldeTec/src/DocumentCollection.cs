@@ -24,8 +24,7 @@ namespace SoldeTec
 
 		public Document New(string name, string type, string id)
 		{
-			Document item = new Document(name, type, id, null);
-			return item;
+			return new Document(name, type, id, null);
 		}
 
 		public DocumentCollection(object parent): base(false, parent)

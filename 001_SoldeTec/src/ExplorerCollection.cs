@@ -41,8 +41,7 @@ namespace SoldeTec
 
 		public Explorer New(string name, object tag, object parent)
 		{
-			Explorer t = new Explorer(name, tag, parent);
-			return t;
+			return new Explorer(name, tag, parent);
 		}
 	}
 }

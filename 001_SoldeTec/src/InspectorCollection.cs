@@ -41,8 +41,7 @@ namespace SoldeTec
 
 		public Inspector New(string name, object tag, object parent)
 		{
-			Inspector t = new Inspector(name, tag, parent);
-			return t;
+			return new Inspector(name, tag, parent);
 		}
 	}
 }

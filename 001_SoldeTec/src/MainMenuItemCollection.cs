@@ -41,8 +41,7 @@ namespace SoldeTec
 
 		public MainMenuItem New(string name, string iconName, object tag)
 		{
-			MainMenuItem t = new MainMenuItem(name, iconName, tag, this);
-			return t;
+			return new MainMenuItem(name, iconName, tag, this);
 		}
 
 		private void MainMenuItem_OnClick(MainMenuItem item, object source)

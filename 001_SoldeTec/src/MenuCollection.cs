@@ -37,8 +37,7 @@ namespace SoldeTec
 
 		public Menu New(string name, string iconName, object tag, object parent)
 		{
-			Menu t = new Menu(name, iconName, tag, parent);
-			return t;
+			return new Menu(name, iconName, tag, parent);
 		}
 	}
 }

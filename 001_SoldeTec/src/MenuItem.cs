@@ -34,7 +34,6 @@ namespace SoldeTec {
             _Title = title;
             _IconName = iconName;
             _Tag = tag;
-            _Title = title;
         }
         
 		// Use this method to force click event

@@ -43,8 +43,7 @@ namespace SoldeTec
 
 		public MenuItem New(string name, string title, string iconName, object tag, object parent)
 		{
-			MenuItem t = new MenuItem(name, title, iconName, tag, parent);
-			return t;
+			return new MenuItem(name, title, iconName, tag, parent);
 		}
 
 		private void MenuItem_OnClick(MenuItem item, object source)

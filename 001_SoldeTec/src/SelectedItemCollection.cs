@@ -22,7 +22,7 @@ namespace SoldeTec
 		new public ItemBase this[int index]
 		{
 			set {base[index] = value;}
-			get {return (ItemBase)base[index];}
+			get {return base[index];}
 		}
 		
 	}

@@ -36,8 +36,7 @@ namespace SoldeTec
 
 		public Tab New(string name, Document document)
 		{
-			Tab tab = new Tab(name, document);
-			return tab;
+			return new Tab(name, document);
 		}
 
 		public Tab GetTabForDocument(Document document)

@@ -41,8 +41,7 @@ namespace SoldeTec
 
 		public ToolBar New(string name)
 		{
-			ToolBar t = new ToolBar(name, this);
-			return t;
+			return new ToolBar(name, this);
 		}
 
 		private void ToolBar_OnClick(ToolBarItem item, object source)

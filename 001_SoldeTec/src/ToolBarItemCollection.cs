@@ -41,8 +41,7 @@ namespace SoldeTec
 
 		public ToolBarItem New(string name, string iconName, object tag)
 		{
-			ToolBarItem t = new ToolBarItem (name, iconName, tag, this);
-			return t;
+			return new ToolBarItem (name, iconName, tag, this);
 		}
 
 		private void ToolBarItem_OnClick(ToolBarItem item, object source)
