@@ -169,7 +169,7 @@ namespace SoldeTec
 		#endregion
 
 		#region "Private Methods"
-		private void item_OnRecordState( ItemBase item, StringArgs s )
+		private void item_OnBeginUpdate( ItemBase item, StringArgs s )
 		{
 			if( OnBeginUpdate != null )
 			{
@@ -323,11 +323,11 @@ namespace SoldeTec
 			{
 				_Document.OnChange -= new ItemChangeHandler( Document_OnChange );
 				_Document.OnShow -= new ItemShowHandler( Document_OnShow );
-				_Document.OnQueryClose -= new ItemQueryCloseHandler(_Document_OnQueryClose);
+				_Document.OnQueryClose -= new ItemQueryCloseHandler(Document_OnQueryClose);
 				_Document = value;
 				_Document.OnChange += new ItemChangeHandler( Document_OnChange );
 				_Document.OnShow += new ItemShowHandler( Document_OnShow );
-				_Document.OnQueryClose += new ItemQueryCloseHandler(_Document_OnQueryClose);
+				_Document.OnQueryClose += new ItemQueryCloseHandler(Document_OnQueryClose);
 				IsDirty = true;
 			}
 		}
@@ -358,7 +358,7 @@ namespace SoldeTec
 			_Document = Document;
 			_Document.OnChange += new ItemChangeHandler( Document_OnChange );
 			_Document.OnShow += new ItemShowHandler( Document_OnShow );
-			_Document.OnQueryClose += new ItemQueryCloseHandler(_Document_OnQueryClose);
+			_Document.OnQueryClose += new ItemQueryCloseHandler(Document_OnQueryClose);
 		}
 
 		private void Document_OnChange( ItemBase item, StringArgs s )
@@ -385,7 +385,7 @@ namespace SoldeTec
 			}
 		}
 
-		private void _Document_OnQueryClose(ItemBase item, ref DialogResultArgs e)
+		private void Document_OnQueryClose(ItemBase item, ref DialogResultArgs e)
 		{
 			if(IsDirty)
 			{
