@@ -102,7 +102,6 @@ Public Class Form1
         ' The time of day is added so that assignments ending at any time on the last day still
         ' fall inside the range.
         Dim endd As String = Me.endDate.ToString("yyyy-MM-ddT23:59:59")
-        Dim dt As DataTable = Nothing
 
 
         ' The consultant is matched as the whole username, and an empty value lists everyone. Quotes
@@ -116,8 +115,7 @@ Public Class Form1
                                     (Contracts2.Username = '{2}' OR '{2}' = '') 
                                     order by CompanyName,StartDate", startd, endd, Replace(consultant, "'", "''"))
         Try
-            dt = SoldeTec.Application.DataService.DataServer.SQLQuery(qry)
-            Return dt
+            Return SoldeTec.Application.DataService.DataServer.SQLQuery(qry)
 
 
         Catch ex As Exception
