@@ -177,7 +177,7 @@ Partial Public Class ControlMain
                         For Each row In ArrayHoldOperatives
                             row.Delete()
                         Next
-                        alTabs.Remove(DirectCast(e.TabPage, Crownwood.DotNetMagic.Controls.TabPage).Text)
+                        alTabs.Remove(e.TabPage.Text)
                         'deal with any changes by calling the tab page close sub
                         e.TabPage.Tag.close()
                     End If
@@ -248,7 +248,7 @@ Partial Public Class ControlMain
         ' changed.
         For Each tabPage In TabControl1.TabPages
             If tabPage.Text = Id Then
-                alTabs.Remove(DirectCast(tabPage, Crownwood.DotNetMagic.Controls.TabPage).Text)
+                alTabs.Remove(tabPage.Text)
                 tabPage.Tag.close()
                 TabControl1.TabPages.Remove(tabPage)
                 tabPage.Dispose()

@@ -560,7 +560,7 @@ Public Class ListOperatives
             rw(0) = SoldeTec.Application.Factory.GetStringKey
             rw("BasicPay") = CDbl(0)
             rw("BasicCharge") = CDbl(0)
-            rw("WeekEnding") = CDate(weekEnding.Date)
+            rw("WeekEnding") = weekEnding.Date
             rw("BasicHours") = CDbl(0)
             rw("PAYE") = ""
             rw("Notes") = ""

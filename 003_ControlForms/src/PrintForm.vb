@@ -128,7 +128,7 @@ Public Class PrintForm
             ' The temporary copy is registered for later deletion.
             Datasource.AddToDeleteList(sTemplate)
 
-            wrdDoc = wrdApp.Documents.Open(sTemplate.ToString)
+            wrdDoc = wrdApp.Documents.Open(sTemplate)
             wrdDoc.Select()
             ' Shown so the user can check and print the filled document.
             wrdApp.Visible = True
