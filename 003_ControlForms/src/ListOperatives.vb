@@ -399,7 +399,6 @@ Public Class ListOperatives
     ''' </summary>
     Private Sub ShowAssignmentForm(ByVal tempFile As String, ByVal OperTimeId As String)
 
-        Dim job As Object = tempFile
         Dim RowIndex As Integer = BindingSource1.Find("Id", OperTimeId)
         Dim rvOperTime As DataRowView = BindingSource1.Item(RowIndex)
         Dim fields As New Dictionary(Of String, String)
@@ -434,7 +433,7 @@ Public Class ListOperatives
         fields.Add("Business", "Educational Establishment")
 
         wrdApp = CreateObject("Word.Application")
-        wrdDoc = wrdApp.Documents.Open(job)
+        wrdDoc = wrdApp.Documents.Open(tempFile)
         wrdDoc.Select()
         wrdApp.Visible = True
         If wrdDoc.Fields.Count = 0 Then Exit Sub
