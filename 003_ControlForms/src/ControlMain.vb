@@ -28,7 +28,7 @@ Partial Public Class ControlMain
 
     Private Sub ControlMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim row As DataRow
-        Dim trimWidth As Integer
+        Dim minHeight As Integer
         Try
 
             For Each row In SoldeTec.Application.CustomTables.Tables("Users").Rows
@@ -69,11 +69,11 @@ Partial Public Class ControlMain
             leaf2 = FormsPanel.AddNewLeaf()
 
 
-            trimWidth = Me.TabbedGroups1.Height
+            minHeight = Me.TabbedGroups1.Height
 
 
-            leaf1.MinimumSize = New System.Drawing.Size(176, trimWidth)
-            FormsPanel.MinimumSize = New System.Drawing.Size(150, trimWidth)
+            leaf1.MinimumSize = New System.Drawing.Size(176, minHeight)
+            FormsPanel.MinimumSize = New System.Drawing.Size(150, minHeight)
             ' leaf1 takes no share of spare space beyond its 176 minimum width. FormsPanel gets
             ' the rest.
             leaf1.Space = 0
@@ -220,17 +220,17 @@ Partial Public Class ControlMain
     End Sub
     Private Sub OnContractClicked(ByVal Id As String)
         Try
-            Dim row1 As DataRow = dsData.Tables("Contracts2").Rows.Find(Id)
-            If row1 Is Nothing Then
+            Dim drContract As DataRow = dsData.Tables("Contracts2").Rows.Find(Id)
+            If drContract Is Nothing Then
                 Exit Sub
             End If
             ' This lookup by title must build the same "CompanyName - Description" string as the
             ' new page's title below, or an already open contract is not found.
-            If alTabs.Contains(Id) Then leaf2.TabControl.TabPages(row1("CompanyName") + " - " + row1("Description").ToString).Selected = True : Exit Sub
+            If alTabs.Contains(Id) Then leaf2.TabControl.TabPages(drContract("CompanyName") + " - " + drContract("Description").ToString).Selected = True : Exit Sub
             alTabs.Add(Id)
             'call the form 
             Dim Details As New ListOperatives(Id, weekEnding, Controller)
-            Dim tp As New Crownwood.DotNetMagic.Controls.TabPage(row1("CompanyName").ToString + " - " + row1("Description").ToString, Details)
+            Dim tp As New Crownwood.DotNetMagic.Controls.TabPage(drContract("CompanyName").ToString + " - " + drContract("Description").ToString, Details)
 
             tp.Tag = Details
             ' Text holds the contract Id, while Title shows "CompanyName - Description". alTabs,
@@ -369,14 +369,14 @@ Partial Public Class ControlMain
             dsData.Merge(SoldeTec.Application.DataService.DataServer.SelectFromTable("OperativesTime", String.Format("WeekEnding = '{0}'", weekEnding.ToString("yyyy-MM-dd"))))
             'check Excel template exists
             If Not System.IO.File.Exists("C:\Program Files (x86)\EVRORO\RSAddIns2\controlexcel.xls") Then MessageBox.Show("The required Excel template file was not found") : Exit Sub
-            Dim x As Excel.Application = CType(CreateObject("Excel.Application"), Excel.Application)
+            Dim xlApp As Excel.Application = CType(CreateObject("Excel.Application"), Excel.Application)
             Dim xlworkbook As Excel.Workbook
             Dim xlWorkSheet As Excel.Worksheet
-            xlworkbook = x.Workbooks.Open("C:\Program Files (x86)\EVRORO\RSAddIns2\controlexcel.xls")
+            xlworkbook = xlApp.Workbooks.Open("C:\Program Files (x86)\EVRORO\RSAddIns2\controlexcel.xls")
             xlWorkSheet = xlworkbook.Worksheets(1)
             xlWorkSheet.Name = "Week Ending " & weekEnding.ToLongDateString
             ' Excel is shown and left running for the user. Nothing here quits or releases it.
-            x.Visible = True
+            xlApp.Visible = True
             'format the workbook sheet
 
             Dim i As Int32 = 0
@@ -384,11 +384,11 @@ Partial Public Class ControlMain
             ' row 1 stays blank and operatives start at row 2, so one contract can hold at most
             ' 499 operatives.
             Dim values(500, 15)
-            Dim x1 As Int32
-            Dim y1 As Int32
-            For y1 = 0 To 14
-                For x1 = 0 To 500
-                    values(x1, y1) = ""
+            Dim x As Int32
+            Dim y As Int32
+            For y = 0 To 14
+                For x = 0 To 500
+                    values(x, y) = ""
                 Next
             Next
             Dim rowcounter As Integer = 5
@@ -417,11 +417,11 @@ Partial Public Class ControlMain
                 If dt > weekEnding Then
                     ' The ContractId and whole-day range are both needed, because dsData holds
                     ' rows merged from other weeks and a stored WeekEnding may carry a time part.
-                    Dim row As DataRow() = dsData.Tables("OperativesTime").Select(String.Format("ContractId = '{0}' AND WeekEnding >= '{1}T00:00:00' AND Weekending <= '{1}T23:59:59'", drv.Item(0), weekEnding.ToString("yyyy-MM-dd")))
+                    Dim rows As DataRow() = dsData.Tables("OperativesTime").Select(String.Format("ContractId = '{0}' AND WeekEnding >= '{1}T00:00:00' AND Weekending <= '{1}T23:59:59'", drv.Item(0), weekEnding.ToString("yyyy-MM-dd")))
 
 
                     'build the data array
-                    If row.Length > 0 Then
+                    If rows.Length > 0 Then
                         xlWorkSheet.Range(rowstart).EntireRow.PasteSpecial(Excel.XlPasteType.xlPasteAll, Excel.XlPasteSpecialOperation.xlPasteSpecialOperationNone)
 
 
@@ -446,7 +446,7 @@ Partial Public Class ControlMain
                         'now hande the details line by line
                         Dim rowcount As Integer = 2
                         Dim rw As DataRow
-                        For Each rw In row
+                        For Each rw In rows
                             values(rowcount, 0) = rw("OperativeName")
                             values(rowcount, 1) = rw("TimeSheetNo").ToString
                             values(rowcount, 2) = rw("PayrollNo").ToString
@@ -476,7 +476,7 @@ Partial Public Class ControlMain
                         ' next block at A12. The array is not cleared between contracts, but
                         ' Resize writes only the current block's rows.
                         xlWorkSheet.Range(rowstart).Resize(rowcount, 16).Value = values
-                        rowcounter += row.Length + 3
+                        rowcounter += rows.Length + 3
                         rowstart = "A" + rowcounter.ToString
 
                     End If
