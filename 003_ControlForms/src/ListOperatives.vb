@@ -172,8 +172,8 @@ Public Class ListOperatives
     End Function
 
     Private Sub SetColumns()
-        Dim ds1 As New DataGridViewCellStyle
-        ds1.Format = "c"
+        Dim currencyFormatter As New DataGridViewCellStyle
+        currencyFormatter.Format = "c"
         With DataGridView1
             .AutoResizeColumns()
             .MultiSelect = True
@@ -219,21 +219,21 @@ Public Class ListOperatives
                 .Columns("PaymentMade").Visible = True
             End If
             .Columns("BasicPay").Visible = True
-            .Columns("BasicPay").DefaultCellStyle = ds1
+            .Columns("BasicPay").DefaultCellStyle = currencyFormatter
             .Columns("BasicCharge").Visible = True
-            .Columns("BasicCharge").DefaultCellStyle = ds1
+            .Columns("BasicCharge").DefaultCellStyle = currencyFormatter
             .Columns("OT1Pay").Visible = False
-            .Columns("OT1Pay").DefaultCellStyle = ds1
+            .Columns("OT1Pay").DefaultCellStyle = currencyFormatter
             .Columns("OT2Pay").Visible = False
-            .Columns("OT2Pay").DefaultCellStyle = ds1
+            .Columns("OT2Pay").DefaultCellStyle = currencyFormatter
             .Columns("OT3Pay").Visible = False
-            .Columns("OT3Pay").DefaultCellStyle = ds1
+            .Columns("OT3Pay").DefaultCellStyle = currencyFormatter
             .Columns("OT1Charge").Visible = False
-            .Columns("OT1Charge").DefaultCellStyle = ds1
+            .Columns("OT1Charge").DefaultCellStyle = currencyFormatter
             .Columns("OT2Charge").Visible = False
-            .Columns("OT2Charge").DefaultCellStyle = ds1
+            .Columns("OT2Charge").DefaultCellStyle = currencyFormatter
             .Columns("OT3Charge").Visible = False
-            .Columns("OT3Charge").DefaultCellStyle = ds1
+            .Columns("OT3Charge").DefaultCellStyle = currencyFormatter
             .Columns("Lastupdate").Visible = False
             .Columns("DayPremium").Visible = False
             .Columns("PayRollNotes").Visible = False
@@ -1099,10 +1099,10 @@ Public Class ListOperatives
         ws.Range("B" & intDetails.ToString).Value = "Totals"
         ws.Range("B" & intDetails.ToString).Select()
         ws.Range("B" & intDetails.ToString).Font.Bold = True
-        Dim days As String() = New String() {"C", "D", "E", "F", "G", "H", "I", "J", "K", "L", "M", "N"}
-        For Each r As String In days
-            ws.Range(r & intDetails.ToString).Select()
-            ws.Range(r & intDetails.ToString).Formula = "=SUM(" & r & "13:" & r & (intDetails - 2).ToString & ")"
+        Dim totalColumns As String() = New String() {"C", "D", "E", "F", "G", "H", "I", "J", "K", "L", "M", "N"}
+        For Each column As String In totalColumns
+            ws.Range(column & intDetails.ToString).Select()
+            ws.Range(column & intDetails.ToString).Formula = "=SUM(" & column & "13:" & column & (intDetails - 2).ToString & ")"
         Next
         'Add the totals for the hours
         intDetails = 0
@@ -1206,10 +1206,10 @@ Public Class ListOperatives
         rgn = ws.Range("B" & intDetails.ToString)
         rgn.Font.Bold = True
         ' Column C (PayRollNo) and the rate columns N to P are not totalled.
-        Dim days As String() = New String() {"D", "E", "F", "G", "H", "I", "J", "K", "L", "M", "Q", "R", "S", "T"}
-        For Each w As String In days
-            ws.Range(w & intDetails.ToString).Select()
-            ws.Range(w & intDetails.ToString).Formula = "=SUM(" & w & "13:" & w & (intDetails - 2).ToString & ")"
+        Dim totalColumns As String() = New String() {"D", "E", "F", "G", "H", "I", "J", "K", "L", "M", "Q", "R", "S", "T"}
+        For Each column As String In totalColumns
+            ws.Range(column & intDetails.ToString).Select()
+            ws.Range(column & intDetails.ToString).Formula = "=SUM(" & column & "13:" & column & (intDetails - 2).ToString & ")"
         Next
         ' The certificate goes two rows below the totals, Signed two rows after that and Date
         ' three further. Totals on row 17 give rows 19, 21 and 24.
