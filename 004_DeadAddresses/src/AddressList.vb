@@ -305,7 +305,6 @@ Public Class AddressList
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
             Cursor.Current = Cursors.WaitCursor
-            Cursor.Current = Cursors.WaitCursor
             If dsData.HasChanges Then
                 DataService.Datasave.SaveData(dsData.GetChanges())
             End If
