@@ -187,8 +187,7 @@ Public Class AddressList
                         'Address found
                     Else
 
-                        Dim result As Integer = ds.Length
-                        For i As Integer = 0 To result - 1
+                        For i As Integer = 0 To ds.Length - 1
 
                             ' A leading "!" marks an address already flagged dead and "?"
                             ' addresses are left unchanged. Only matches that pass this check
@@ -346,10 +345,9 @@ Public Class AddressList
                     Dim ContactId As String
 
                     If ds.Length <> 0 Then
-                        Dim result As Integer = ds.Length
                         ' Only the date part is stored, in yyyy-MM-dd form.
                         Dim timestamp = Date.Today.ToString("yyyy-MM-dd")
-                        For i As Integer = 0 To result - 1
+                        For i As Integer = 0 To ds.Length - 1
                             ContactId = ds(i)("ContactId")
                             ' The journal entry records the contact's current Descriptor, so it
                             ' must be written before the update sets it to 99.
