@@ -82,7 +82,7 @@ Public Class AddressList
 
             If .ShowDialog() <> DialogResult.Cancel Then
 
-                If Not GetExcelData2(OpenFileDialog1.FileName, Path.GetExtension(OpenFileDialog1.FileName)) Then
+                If Not GetExcelData(OpenFileDialog1.FileName, Path.GetExtension(OpenFileDialog1.FileName)) Then
                     OpenFileDialog1.Dispose()
                     MsgBox("No data")
                     Exit Sub
@@ -114,7 +114,7 @@ Public Class AddressList
     End Sub
 
 
-    Private Function GetExcelData2(filename As String, fileType As String) As Boolean
+    Private Function GetExcelData(filename As String, fileType As String) As Boolean
 
         Try
             Cursor.Current = Cursors.WaitCursor
