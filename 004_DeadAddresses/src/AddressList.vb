@@ -177,29 +177,29 @@ Public Class AddressList
 
                     ' The input address matches a stored address that is the same (in any case).
                     ' Quotes are doubled so the value stays inside the filter literal.
-                    Dim ds As DataRow() = dtContacts.Select(String.Format("Email = '{0}'", dr(0).ToString.Trim.Replace("'", "''")))
+                    Dim matches As DataRow() = dtContacts.Select(String.Format("Email = '{0}'", dr(0).ToString.Trim.Replace("'", "''")))
                     Dim email As String
 
                     'Address not on database
-                    If ds.Length = 0 Then
+                    If matches.Length = 0 Then
                         'NOP:
 
                         'Address found
                     Else
 
-                        For i As Integer = 0 To ds.Length - 1
+                        For i As Integer = 0 To matches.Length - 1
 
                             ' A leading "!" marks an address already flagged dead and "?"
                             ' addresses are left unchanged. Only matches that pass this check
                             ' count, get logged or set Done.
-                            If Not (ds(i)("Email").ToString.StartsWith("?") Or ds(i)("Email").ToString().StartsWith("!")) Then
-                                Dim ContactId As String = ds(i)(0)
-                                email = "!" + ds(i)("Email").ToString.Trim
+                            If Not (matches(i)("Email").ToString.StartsWith("?") Or matches(i)("Email").ToString().StartsWith("!")) Then
+                                Dim ContactId As String = matches(i)(0)
+                                email = "!" + matches(i)("Email").ToString.Trim
                                 DataService.Datasave.SQLNonQuery(String.Format("Update Contacts Set Email='{0}', Newsletter='False' Where ContactId='{1}'", email.Replace("'", "''"), ContactId.Replace("'", "''")))
                                 ' The loaded contact is marked too, so a later run passes over it.
-                                ds(i)("Email") = email
+                                matches(i)("Email") = email
 
-                                CreateLog(ds(i)(0), dr)
+                                CreateLog(matches(i)(0), dr)
                                 ' Done becomes True only when at least one contact was updated for
                                 ' this row.
                                 dr("Done") = True
@@ -341,18 +341,18 @@ Public Class AddressList
                 If (Not String.IsNullOrEmpty(dr(0).ToString.Trim)) Then
 
                     ' This uses an exact match, unlike the prefix match in Run.
-                    Dim ds As DataRow() = dtContacts.Select(String.Format("Email = '{0}'", dr(0).ToString.Trim.Replace("'", "''")))
+                    Dim matches As DataRow() = dtContacts.Select(String.Format("Email = '{0}'", dr(0).ToString.Trim.Replace("'", "''")))
                     Dim ContactId As String
 
-                    If ds.Length <> 0 Then
+                    If matches.Length <> 0 Then
                         ' Only the date part is stored, in yyyy-MM-dd form.
                         Dim timestamp = Date.Today.ToString("yyyy-MM-dd")
-                        For i As Integer = 0 To ds.Length - 1
-                            ContactId = ds(i)("ContactId")
+                        For i As Integer = 0 To matches.Length - 1
+                            ContactId = matches(i)("ContactId")
                             ' The journal entry records the contact's current Descriptor, so it
                             ' must be written before the update sets it to 99.
                             Dim sql1 As String = String.Format("Insert Into Journal (EventId, EventDate,Event, Username, Text, Value, EntityId, Name) 
-                                                Values('{0}', '{1}',17,'Admin','{2}', {3},'{4}', '{5}')", Factory.GetStringKey(), timestamp, ds(i)("LastName").ToString().Replace("'", "''"), CInt(ds(i)("Descriptor")), ContactId, ds(i)("DisplayName").ToString().Replace("'", "''"))
+                                                Values('{0}', '{1}',17,'Admin','{2}', {3},'{4}', '{5}')", Factory.GetStringKey(), timestamp, matches(i)("LastName").ToString().Replace("'", "''"), CInt(matches(i)("Descriptor")), ContactId, matches(i)("DisplayName").ToString().Replace("'", "''"))
                             DataService.Datasave.SQLNonQuery(sql1)
                             Dim sql2 As String = String.Format("Update Contacts Set Descriptor=99 Where ContactId='{0}'", ContactId)
                             DataService.Datasave.SQLNonQuery(sql2)
