@@ -245,50 +245,50 @@ Public Class AddressList
 
     Private Sub CreateLog(ContactId As String, ByRef dr As DataRow)
 
-        Dim dr1 As DataRow = dsData.Tables("LogItems").NewRow()
+        Dim logItem As DataRow = dsData.Tables("LogItems").NewRow()
 
-        dr1(0) = Factory.GetStringKey()
-        dr1("ItemId") = ContactId
-        dr1("LogDate") = DateTime.Now
+        logItem(0) = Factory.GetStringKey()
+        logItem("ItemId") = ContactId
+        logItem("LogDate") = DateTime.Now
         ' Column 0 is the address and column 1 the reason. The text is trimmed and capped at 500
         ' characters.
-        dr1("Subject") = StringLimit("E-Mail address " + dr(0) + " is not available." + Environment.NewLine + "Reason: " + dr(1).ToString(), 500)
-        dr1("Type") = 0
-        dr1("ShortUser") = "Admin"
-        dr1("Icon") = 1
-        dr1("UserId") = ""
-        dr1("Highlight") = 1
-        dr1("CompanyId") = ""
-        dr1("HasLogData") = False
-        dr1.EndEdit()
+        logItem("Subject") = StringLimit("E-Mail address " + dr(0) + " is not available." + Environment.NewLine + "Reason: " + dr(1).ToString(), 500)
+        logItem("Type") = 0
+        logItem("ShortUser") = "Admin"
+        logItem("Icon") = 1
+        logItem("UserId") = ""
+        logItem("Highlight") = 1
+        logItem("CompanyId") = ""
+        logItem("HasLogData") = False
+        logItem.EndEdit()
 
         ' Column 2 of the input row is optional detail text (a sheet of two columns has the Done
         ' column there). When present it goes into a LogData row linked through LogDataId.
         If dr.Table.Columns(2).ColumnName = "Done" OrElse String.IsNullOrEmpty(dr(2).ToString().Trim()) Then
 
-            dr1("HasLogData") = False
-            dr1.EndEdit()
+            logItem("HasLogData") = False
+            logItem.EndEdit()
 
         Else
 
-            dr1("HasLogData") = True
+            logItem("HasLogData") = True
 
-            Dim dr2 As DataRow = dsData.Tables("LogData").NewRow()
+            Dim logData As DataRow = dsData.Tables("LogData").NewRow()
 
-            dr2(0) = Factory.GetStringKey()
-            dr2(1) = dr(2).ToString.Trim
-            dr2(2) = 0
+            logData(0) = Factory.GetStringKey()
+            logData(1) = dr(2).ToString.Trim
+            logData(2) = 0
 
-            dr1("LogDataId") = dr2(0).ToString
+            logItem("LogDataId") = logData(0).ToString
 
-            dr1.EndEdit()
+            logItem.EndEdit()
 
-            dsData.Tables("LogData").Rows.Add(dr2)
+            dsData.Tables("LogData").Rows.Add(logData)
 
         End If
 
 
-        dsData.Tables("LogItems").Rows.Add(dr1)
+        dsData.Tables("LogItems").Rows.Add(logItem)
 
     End Sub
 
