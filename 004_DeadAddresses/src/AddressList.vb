@@ -340,7 +340,7 @@ Public Class AddressList
 
                 If (Not String.IsNullOrEmpty(dr(0).ToString.Trim)) Then
 
-                    ' This uses an exact match, unlike the prefix match in Run.
+                    ' This uses the same whole-address match as Run.
                     Dim matches As DataRow() = dtContacts.Select(String.Format("Email = '{0}'", dr(0).ToString.Trim.Replace("'", "''")))
                     Dim ContactId As String
 
