@@ -82,7 +82,7 @@ Public Class AddressList
 
             If .ShowDialog() <> DialogResult.Cancel Then
 
-                If Not GetExcelData2(OpenFileDialog1.FileName, Path.GetExtension(OpenFileDialog1.FileName)) Then
+                If Not GetExcelData(OpenFileDialog1.FileName, Path.GetExtension(OpenFileDialog1.FileName)) Then
                     OpenFileDialog1.Dispose()
                     MsgBox("No data")
                     Exit Sub
@@ -114,7 +114,7 @@ Public Class AddressList
     End Sub
 
 
-    Private Function GetExcelData2(filename As String, fileType As String) As Boolean
+    Private Function GetExcelData(filename As String, fileType As String) As Boolean
 
         Try
             Cursor.Current = Cursors.WaitCursor
@@ -177,30 +177,29 @@ Public Class AddressList
 
                     ' The input address matches a stored address that is the same (in any case).
                     ' Quotes are doubled so the value stays inside the filter literal.
-                    Dim ds As DataRow() = dtContacts.Select(String.Format("Email = '{0}'", dr(0).ToString.Trim.Replace("'", "''")))
+                    Dim matches As DataRow() = dtContacts.Select(String.Format("Email = '{0}'", dr(0).ToString.Trim.Replace("'", "''")))
                     Dim email As String
 
                     'Address not on database
-                    If ds.Length = 0 Then
+                    If matches.Length = 0 Then
                         'NOP:
 
                         'Address found
                     Else
 
-                        Dim result As Integer = ds.Length
-                        For i As Integer = 0 To result - 1
+                        For i As Integer = 0 To matches.Length - 1
 
                             ' A leading "!" marks an address already flagged dead and "?"
                             ' addresses are left unchanged. Only matches that pass this check
                             ' count, get logged or set Done.
-                            If Not (ds(i)("Email").ToString.StartsWith("?") Or ds(i)("Email").ToString().StartsWith("!")) Then
-                                Dim ContactId As String = ds(i)(0)
-                                email = "!" + ds(i)("Email").ToString.Trim
+                            If Not (matches(i)("Email").ToString.StartsWith("?") Or matches(i)("Email").ToString().StartsWith("!")) Then
+                                Dim ContactId As String = matches(i)(0)
+                                email = "!" + matches(i)("Email").ToString.Trim
                                 DataService.Datasave.SQLNonQuery(String.Format("Update Contacts Set Email='{0}', Newsletter='False' Where ContactId='{1}'", email.Replace("'", "''"), ContactId.Replace("'", "''")))
                                 ' The loaded contact is marked too, so a later run passes over it.
-                                ds(i)("Email") = email
+                                matches(i)("Email") = email
 
-                                CreateLog(ds(i)(0), dr)
+                                CreateLog(matches(i)(0), dr)
                                 ' Done becomes True only when at least one contact was updated for
                                 ' this row.
                                 dr("Done") = True
@@ -246,50 +245,50 @@ Public Class AddressList
 
     Private Sub CreateLog(ContactId As String, ByRef dr As DataRow)
 
-        Dim dr1 As DataRow = dsData.Tables("LogItems").NewRow()
+        Dim logItem As DataRow = dsData.Tables("LogItems").NewRow()
 
-        dr1(0) = Factory.GetStringKey()
-        dr1("ItemId") = ContactId
-        dr1("LogDate") = DateTime.Now
+        logItem(0) = Factory.GetStringKey()
+        logItem("ItemId") = ContactId
+        logItem("LogDate") = DateTime.Now
         ' Column 0 is the address and column 1 the reason. The text is trimmed and capped at 500
         ' characters.
-        dr1("Subject") = StringLimit("E-Mail address " + dr(0) + " is not available." + Environment.NewLine + "Reason: " + dr(1).ToString(), 500)
-        dr1("Type") = 0
-        dr1("ShortUser") = "Admin"
-        dr1("Icon") = 1
-        dr1("UserId") = ""
-        dr1("Highlight") = 1
-        dr1("CompanyId") = ""
-        dr1("HasLogData") = False
-        dr1.EndEdit()
+        logItem("Subject") = StringLimit("E-Mail address " + dr(0) + " is not available." + Environment.NewLine + "Reason: " + dr(1).ToString(), 500)
+        logItem("Type") = 0
+        logItem("ShortUser") = "Admin"
+        logItem("Icon") = 1
+        logItem("UserId") = ""
+        logItem("Highlight") = 1
+        logItem("CompanyId") = ""
+        logItem("HasLogData") = False
+        logItem.EndEdit()
 
         ' Column 2 of the input row is optional detail text (a sheet of two columns has the Done
         ' column there). When present it goes into a LogData row linked through LogDataId.
         If dr.Table.Columns(2).ColumnName = "Done" OrElse String.IsNullOrEmpty(dr(2).ToString().Trim()) Then
 
-            dr1("HasLogData") = False
-            dr1.EndEdit()
+            logItem("HasLogData") = False
+            logItem.EndEdit()
 
         Else
 
-            dr1("HasLogData") = True
+            logItem("HasLogData") = True
 
-            Dim dr2 As DataRow = dsData.Tables("LogData").NewRow()
+            Dim logData As DataRow = dsData.Tables("LogData").NewRow()
 
-            dr2(0) = Factory.GetStringKey()
-            dr2(1) = dr(2).ToString.Trim
-            dr2(2) = 0
+            logData(0) = Factory.GetStringKey()
+            logData(1) = dr(2).ToString.Trim
+            logData(2) = 0
 
-            dr1("LogDataId") = dr2(0).ToString
+            logItem("LogDataId") = logData(0).ToString
 
-            dr1.EndEdit()
+            logItem.EndEdit()
 
-            dsData.Tables("LogData").Rows.Add(dr2)
+            dsData.Tables("LogData").Rows.Add(logData)
 
         End If
 
 
-        dsData.Tables("LogItems").Rows.Add(dr1)
+        dsData.Tables("LogItems").Rows.Add(logItem)
 
     End Sub
 
@@ -304,7 +303,6 @@ Public Class AddressList
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
-            Cursor.Current = Cursors.WaitCursor
             Cursor.Current = Cursors.WaitCursor
             If dsData.HasChanges Then
                 DataService.Datasave.SaveData(dsData.GetChanges())
@@ -342,20 +340,19 @@ Public Class AddressList
 
                 If (Not String.IsNullOrEmpty(dr(0).ToString.Trim)) Then
 
-                    ' This uses an exact match, unlike the prefix match in Run.
-                    Dim ds As DataRow() = dtContacts.Select(String.Format("Email = '{0}'", dr(0).ToString.Trim.Replace("'", "''")))
+                    ' This uses the same whole-address match as Run.
+                    Dim matches As DataRow() = dtContacts.Select(String.Format("Email = '{0}'", dr(0).ToString.Trim.Replace("'", "''")))
                     Dim ContactId As String
 
-                    If ds.Length <> 0 Then
-                        Dim result As Integer = ds.Length
+                    If matches.Length <> 0 Then
                         ' Only the date part is stored, in yyyy-MM-dd form.
                         Dim timestamp = Date.Today.ToString("yyyy-MM-dd")
-                        For i As Integer = 0 To result - 1
-                            ContactId = ds(i)("ContactId")
+                        For i As Integer = 0 To matches.Length - 1
+                            ContactId = matches(i)("ContactId")
                             ' The journal entry records the contact's current Descriptor, so it
                             ' must be written before the update sets it to 99.
                             Dim sql1 As String = String.Format("Insert Into Journal (EventId, EventDate,Event, Username, Text, Value, EntityId, Name) 
-                                                Values('{0}', '{1}',17,'Admin','{2}', {3},'{4}', '{5}')", Factory.GetStringKey(), timestamp, ds(i)("LastName").ToString().Replace("'", "''"), CInt(ds(i)("Descriptor")), ContactId, ds(i)("DisplayName").ToString().Replace("'", "''"))
+                                                Values('{0}', '{1}',17,'Admin','{2}', {3},'{4}', '{5}')", Factory.GetStringKey(), timestamp, matches(i)("LastName").ToString().Replace("'", "''"), CInt(matches(i)("Descriptor")), ContactId, matches(i)("DisplayName").ToString().Replace("'", "''"))
                             DataService.Datasave.SQLNonQuery(sql1)
                             Dim sql2 As String = String.Format("Update Contacts Set Descriptor=99 Where ContactId='{0}'", ContactId)
                             DataService.Datasave.SQLNonQuery(sql2)
