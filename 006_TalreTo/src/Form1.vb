@@ -471,32 +471,32 @@ Public Class Form1
                                                    Contacts ON Contracts2.OperativeId = Contacts.ContactId Where ContractId='{0}'", SqlText(id))
                     Dim dt As DataTable = SoldeTec.Application.DataService.DataServer.SQLQuery(q)
                     If dt.Rows.Count = 0 Then Exit Sub
-                    Dim row2 As DataRow = dt.Rows(0)
+                    Dim contractRow As DataRow = dt.Rows(0)
                     ' Null numeric columns are set to 0 so the CDec and CInt conversions below do
                     ' not fail on DBNull.
-                    If IsDBNull(row2("ChargeRate")) Then row2("ChargeRate") = 0.0
-                    If IsDBNull(row2("PayRate")) Then row2("PayRate") = 0.0
-                    If IsDBNull(row2("EstimatedValue")) Then row2("EstimatedValue") = 0.0
-                    If IsDBNull(row2("StandardHours")) Then row2("StandardHours") = 0.0
-                    If IsDBNull(row2("PayPlan")) Then row2("PayPlan") = 0
+                    If IsDBNull(contractRow("ChargeRate")) Then contractRow("ChargeRate") = 0.0
+                    If IsDBNull(contractRow("PayRate")) Then contractRow("PayRate") = 0.0
+                    If IsDBNull(contractRow("EstimatedValue")) Then contractRow("EstimatedValue") = 0.0
+                    If IsDBNull(contractRow("StandardHours")) Then contractRow("StandardHours") = 0.0
+                    If IsDBNull(contractRow("PayPlan")) Then contractRow("PayPlan") = 0
                     Dim contractDetails As New Assignment With {
                     .ContractId = id,
-                    .Operative = row2("Operative").ToString,
-                    .Company = row2("CompanyName").ToString,
-                    .JobTitle = row2("Description").ToString,
-                    .Location = row2("SiteReference").ToString,
-                    .Team = row2("SiteName").ToString,
-                    .HiringManager = row2("DisplayName").ToString,
-                    .Agency = row2("CandidateProvider").ToString,
-                    .UmbrellaCompany = row2("PAYE").ToString,
-                    .StartDate = CDate(row2("StartDate")),
-                    .EndDate = CDate(row2("EndDate")),
-                    .ChargeRate = CDec(row2("ChargeRate")),
-                    .PayRate = CDec(row2("PayRate")),
-                    .MileageRate = CDec(row2("EstimatedValue")),
-                    .HoursPerPayment = CDec(row2("StandardHours")),
-                    .PayPlan = CInt(row2("PayPlan")),
-                    .Notes = row2("Notes").ToString
+                    .Operative = contractRow("Operative").ToString,
+                    .Company = contractRow("CompanyName").ToString,
+                    .JobTitle = contractRow("Description").ToString,
+                    .Location = contractRow("SiteReference").ToString,
+                    .Team = contractRow("SiteName").ToString,
+                    .HiringManager = contractRow("DisplayName").ToString,
+                    .Agency = contractRow("CandidateProvider").ToString,
+                    .UmbrellaCompany = contractRow("PAYE").ToString,
+                    .StartDate = CDate(contractRow("StartDate")),
+                    .EndDate = CDate(contractRow("EndDate")),
+                    .ChargeRate = CDec(contractRow("ChargeRate")),
+                    .PayRate = CDec(contractRow("PayRate")),
+                    .MileageRate = CDec(contractRow("EstimatedValue")),
+                    .HoursPerPayment = CDec(contractRow("StandardHours")),
+                    .PayPlan = CInt(contractRow("PayPlan")),
+                    .Notes = contractRow("Notes").ToString
                 }
                     dt.Dispose()
                     Dim f3 As New Contract3(contractDetails)
