@@ -499,9 +499,9 @@ Public Class Form1
                     .Notes = contractRow("Notes").ToString
                 }
                     dt.Dispose()
-                    Dim f3 As New Contract3(contractDetails)
-                    f3.ShowDialog()
-                    f3.Dispose()
+                    Dim contractForm As New Contract3(contractDetails)
+                    contractForm.ShowDialog()
+                    contractForm.Dispose()
                 Case 6
                     ' The data object and its dataset are created once and reused for every
                     ' interview opened from this form.
@@ -510,8 +510,8 @@ Public Class Form1
                         dsData = Datasource.GetDataset
                     End If
                     id = BindingSource1(row)("InterviewId").ToString
-                    Dim q2 = String.Format("select * From Interviews Where InterviewId='{0}'", SqlText(id))
-                    Dim dt As DataTable = SoldeTec.Application.DataService.DataServer.SQLQuery(q2)
+                    Dim q = String.Format("select * From Interviews Where InterviewId='{0}'", SqlText(id))
+                    Dim dt As DataTable = SoldeTec.Application.DataService.DataServer.SQLQuery(q)
                     If dt.Rows.Count = 0 Then Exit Sub
                     ' Merge matches tables by name, so the row lands in the dataset's Interviews
                     ' table.
@@ -520,14 +520,14 @@ Public Class Form1
                     ' Marks the merged rows unchanged, so they are not pending changes before the
                     ' dialog edits them.
                     dsData.Tables("Interviews").AcceptChanges()
-                    Dim f4 = SoldeTec.Application.Factory.GetNewInterview(Datasource, id)
-                    Dim res As DialogResult = f4.ShowDialog()
+                    Dim interviewForm = SoldeTec.Application.Factory.GetNewInterview(Datasource, id)
+                    Dim res As DialogResult = interviewForm.ShowDialog()
                     ' Changes are saved only when the dialog closes with OK.
                     If res = DialogResult.OK Then
                         Datasource.Save()
                     End If
 
-                    f4.Dispose()
+                    interviewForm.Dispose()
             End Select
 
 
