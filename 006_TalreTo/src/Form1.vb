@@ -194,10 +194,10 @@ Public Class Form1
             If viewIndex < ViewsList.Count - 1 Then
                 viewIndex += 1
             End If
-            Dim drv As ViewDates = ViewsList(viewIndex)
-            Label21.Text = drv.Period
-            startDate = drv.StartDate
-            endDate = drv.EndDate
+            Dim view As ViewDates = ViewsList(viewIndex)
+            Label21.Text = view.Period
+            startDate = view.StartDate
+            endDate = view.EndDate
 
 
             ShowData()
@@ -212,10 +212,10 @@ Public Class Form1
         If viewIndex > 0 Then
             viewIndex -= 1
         End If
-        Dim drv As ViewDates = ViewsList(viewIndex)
-        Label21.Text = drv.Period
-        startDate = drv.StartDate
-        endDate = drv.EndDate
+        Dim view As ViewDates = ViewsList(viewIndex)
+        Label21.Text = view.Period
+        startDate = view.StartDate
+        endDate = view.EndDate
 
         ShowData()
         DataGridView1.DataSource = Nothing
