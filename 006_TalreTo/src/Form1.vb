@@ -194,10 +194,10 @@ Public Class Form1
             If viewIndex < ViewsList.Count - 1 Then
                 viewIndex += 1
             End If
-            Dim drv As ViewDates = ViewsList(viewIndex)
-            Label21.Text = drv.Period
-            startDate = drv.StartDate
-            endDate = drv.EndDate
+            Dim view As ViewDates = ViewsList(viewIndex)
+            Label21.Text = view.Period
+            startDate = view.StartDate
+            endDate = view.EndDate
 
 
             ShowData()
@@ -212,10 +212,10 @@ Public Class Form1
         If viewIndex > 0 Then
             viewIndex -= 1
         End If
-        Dim drv As ViewDates = ViewsList(viewIndex)
-        Label21.Text = drv.Period
-        startDate = drv.StartDate
-        endDate = drv.EndDate
+        Dim view As ViewDates = ViewsList(viewIndex)
+        Label21.Text = view.Period
+        startDate = view.StartDate
+        endDate = view.EndDate
 
         ShowData()
         DataGridView1.DataSource = Nothing
@@ -471,37 +471,37 @@ Public Class Form1
                                                    Contacts ON Contracts2.OperativeId = Contacts.ContactId Where ContractId='{0}'", SqlText(id))
                     Dim dt As DataTable = SoldeTec.Application.DataService.DataServer.SQLQuery(q)
                     If dt.Rows.Count = 0 Then Exit Sub
-                    Dim row2 As DataRow = dt.Rows(0)
+                    Dim contractRow As DataRow = dt.Rows(0)
                     ' Null numeric columns are set to 0 so the CDec and CInt conversions below do
                     ' not fail on DBNull.
-                    If IsDBNull(row2("ChargeRate")) Then row2("ChargeRate") = 0.0
-                    If IsDBNull(row2("PayRate")) Then row2("PayRate") = 0.0
-                    If IsDBNull(row2("EstimatedValue")) Then row2("EstimatedValue") = 0.0
-                    If IsDBNull(row2("StandardHours")) Then row2("StandardHours") = 0.0
-                    If IsDBNull(row2("PayPlan")) Then row2("PayPlan") = 0
+                    If IsDBNull(contractRow("ChargeRate")) Then contractRow("ChargeRate") = 0.0
+                    If IsDBNull(contractRow("PayRate")) Then contractRow("PayRate") = 0.0
+                    If IsDBNull(contractRow("EstimatedValue")) Then contractRow("EstimatedValue") = 0.0
+                    If IsDBNull(contractRow("StandardHours")) Then contractRow("StandardHours") = 0.0
+                    If IsDBNull(contractRow("PayPlan")) Then contractRow("PayPlan") = 0
                     Dim contractDetails As New Assignment With {
                     .ContractId = id,
-                    .Operative = row2("Operative").ToString,
-                    .Company = row2("CompanyName").ToString,
-                    .JobTitle = row2("Description").ToString,
-                    .Location = row2("SiteReference").ToString,
-                    .Team = row2("SiteName").ToString,
-                    .HiringManager = row2("DisplayName").ToString,
-                    .Agency = row2("CandidateProvider").ToString,
-                    .UmbrellaCompany = row2("PAYE").ToString,
-                    .StartDate = CDate(row2("StartDate")),
-                    .EndDate = CDate(row2("EndDate")),
-                    .ChargeRate = CDec(row2("ChargeRate")),
-                    .PayRate = CDec(row2("PayRate")),
-                    .MileageRate = CDec(row2("EstimatedValue")),
-                    .HoursPerPayment = CDec(row2("StandardHours")),
-                    .PayPlan = CInt(row2("PayPlan")),
-                    .Notes = row2("Notes").ToString
+                    .Operative = contractRow("Operative").ToString,
+                    .Company = contractRow("CompanyName").ToString,
+                    .JobTitle = contractRow("Description").ToString,
+                    .Location = contractRow("SiteReference").ToString,
+                    .Team = contractRow("SiteName").ToString,
+                    .HiringManager = contractRow("DisplayName").ToString,
+                    .Agency = contractRow("CandidateProvider").ToString,
+                    .UmbrellaCompany = contractRow("PAYE").ToString,
+                    .StartDate = CDate(contractRow("StartDate")),
+                    .EndDate = CDate(contractRow("EndDate")),
+                    .ChargeRate = CDec(contractRow("ChargeRate")),
+                    .PayRate = CDec(contractRow("PayRate")),
+                    .MileageRate = CDec(contractRow("EstimatedValue")),
+                    .HoursPerPayment = CDec(contractRow("StandardHours")),
+                    .PayPlan = CInt(contractRow("PayPlan")),
+                    .Notes = contractRow("Notes").ToString
                 }
                     dt.Dispose()
-                    Dim f3 As New Contract3(contractDetails)
-                    f3.ShowDialog()
-                    f3.Dispose()
+                    Dim contractForm As New Contract3(contractDetails)
+                    contractForm.ShowDialog()
+                    contractForm.Dispose()
                 Case 6
                     ' The data object and its dataset are created once and reused for every
                     ' interview opened from this form.
@@ -510,8 +510,8 @@ Public Class Form1
                         dsData = Datasource.GetDataset
                     End If
                     id = BindingSource1(row)("InterviewId").ToString
-                    Dim q2 = String.Format("select * From Interviews Where InterviewId='{0}'", SqlText(id))
-                    Dim dt As DataTable = SoldeTec.Application.DataService.DataServer.SQLQuery(q2)
+                    Dim q = String.Format("select * From Interviews Where InterviewId='{0}'", SqlText(id))
+                    Dim dt As DataTable = SoldeTec.Application.DataService.DataServer.SQLQuery(q)
                     If dt.Rows.Count = 0 Then Exit Sub
                     ' Merge matches tables by name, so the row lands in the dataset's Interviews
                     ' table.
@@ -520,14 +520,14 @@ Public Class Form1
                     ' Marks the merged rows unchanged, so they are not pending changes before the
                     ' dialog edits them.
                     dsData.Tables("Interviews").AcceptChanges()
-                    Dim f4 = SoldeTec.Application.Factory.GetNewInterview(Datasource, id)
-                    Dim res As DialogResult = f4.ShowDialog()
+                    Dim interviewForm = SoldeTec.Application.Factory.GetNewInterview(Datasource, id)
+                    Dim res As DialogResult = interviewForm.ShowDialog()
                     ' Changes are saved only when the dialog closes with OK.
                     If res = DialogResult.OK Then
                         Datasource.Save()
                     End If
 
-                    f4.Dispose()
+                    interviewForm.Dispose()
             End Select
 
 
