@@ -280,7 +280,6 @@ Public Class Form1
         Try
             Cursor.Current = Cursors.WaitCursor
 
-            Cursor.Current = Cursors.WaitCursor
             ' Nothing is saved when no log rows were added. After a failed save the error is shown
             ' and the form stays open, so the log rows can be saved again.
             If dsData.HasChanges() Then SoldeTec.Application.DataService.Datasave.SaveData(dsData.GetChanges)
