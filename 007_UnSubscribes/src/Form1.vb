@@ -168,9 +168,9 @@ Public Class Form1
                 ' A row done by an earlier run is not done again.
                 If dr("Done") = True Then Continue For
 
-                Dim CMilestones() As DataRow = dtContacts.Select(String.Format("Email = '{0}'", dr.Item(0).ToString.Trim.Replace("'", "''")))
-                If CMilestones.Length <> 0 Then
-                    Dim Rows As Integer = CMilestones.Length()
+                Dim MatchingContacts() As DataRow = dtContacts.Select(String.Format("Email = '{0}'", dr.Item(0).ToString.Trim.Replace("'", "''")))
+                If MatchingContacts.Length <> 0 Then
+                    Dim Rows As Integer = MatchingContacts.Length()
                     Dim ContactId As String
                     ' Reset for each spreadsheet row. While the checkbox is clear, sqlEmail stays
                     ' empty and only Newsletter is changed.
@@ -181,15 +181,15 @@ Public Class Form1
 
                         ' Addresses starting with "!" count as already disabled, since that is the
                         ' prefix the checkbox adds. Those starting with "?" are skipped too.
-                        If CMilestones(x).Item("Email").ToString.StartsWith("?") = True Or CMilestones(x).Item("Email").ToString.StartsWith("!") = True Then
+                        If MatchingContacts(x).Item("Email").ToString.StartsWith("?") = True Or MatchingContacts(x).Item("Email").ToString.StartsWith("!") = True Then
                             Continue For
                         End If
-                        ContactId = CMilestones(x).Item(0)
+                        ContactId = MatchingContacts(x).Item(0)
                         If CheckBox1.Checked = True Then
-                            EmailAddress = "!" + CMilestones(x).Item("Email").ToString.Trim
+                            EmailAddress = "!" + MatchingContacts(x).Item("Email").ToString.Trim
                             sqlEmail = String.Format(", Email='{0}'", EmailAddress.Replace("'", "''"))
                             ' The loaded contact is marked too, so a later run passes over it.
-                            CMilestones(x).Item("Email") = EmailAddress
+                            MatchingContacts(x).Item("Email") = EmailAddress
                         End If
 
 
@@ -197,7 +197,7 @@ Public Class Form1
                         SoldeTec.Application.DataService.Datasave.SQLNonQuery(String.Format("Update Contacts Set Newsletter='False'{0} Where ContactId='{1}'", sqlEmail, ContactId.Replace("'", "''")))
 
                         'Create Log
-                        CreateLog(CMilestones(x).Item(0), dr)
+                        CreateLog(MatchingContacts(x).Item(0), dr)
 
                         'Update the input data
                         dr("Done") = True
