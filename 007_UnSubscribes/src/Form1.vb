@@ -170,14 +170,13 @@ Public Class Form1
 
                 Dim MatchingContacts() As DataRow = dtContacts.Select(String.Format("Email = '{0}'", dr.Item(0).ToString.Trim.Replace("'", "''")))
                 If MatchingContacts.Length <> 0 Then
-                    Dim Rows As Integer = MatchingContacts.Length()
                     Dim ContactId As String
                     ' Reset for each spreadsheet row. While the checkbox is clear, sqlEmail stays
                     ' empty and only Newsletter is changed.
                     Dim EmailAddress As String = String.Empty
                     Dim sqlEmail As String = String.Empty
 
-                    For x As Integer = 0 To Rows - 1
+                    For x As Integer = 0 To MatchingContacts.Length - 1
 
                         ' Addresses starting with "!" count as already disabled, since that is the
                         ' prefix the checkbox adds. Those starting with "?" are skipped too.
