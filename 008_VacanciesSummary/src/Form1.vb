@@ -31,10 +31,10 @@ Public Class Form1
         End With
 
         'Taldalio extra columns
-        Dim args() As DataRow = DirectCast(SoldeTec.Application.CustomTables, DataSet).Tables("Settings").Select()
+        Dim settingsRows() As DataRow = DirectCast(SoldeTec.Application.CustomTables, DataSet).Tables("Settings").Select()
         ' Any Settings row with Id 197 switches the form to TaldalioReport and the placement
         ' filters. Otherwise the Definitions group stays and the Placements group is hidden.
-        If args.Count(Function(p) p.Item("Id") = 197) > 0 Then
+        If settingsRows.Count(Function(p) p.Item("Id") = 197) > 0 Then
             IsTaldalio = True
         End If
         If IsTaldalio Then
