@@ -6,7 +6,7 @@ Public Class Report
 #Region "Members"
     Private dt As DataTable
     Private reportPeriod As String = "Month"
-    Private reportDate1 As Date = Date.Today
+    Private _reportDate As Date = Date.Today
     Private startDate As Date
     Private endDate As Date
     Private startDateString As String
@@ -107,10 +107,10 @@ Public Class Report
 
     Public Property ReportDate() As Date
         Get
-            Return reportDate1
+            Return _reportDate
         End Get
-        Set(ByVal value1 As Date)
-            reportDate1 = value1
+        Set(ByVal value As Date)
+            _reportDate = value
         End Set
     End Property
     Public Property Period() As String
@@ -745,10 +745,10 @@ Public Class Report
         Try
             Select Case reportPeriod
                 Case "Day"
-                    startDate = reportDate1
-                    endDate = reportDate1
+                    startDate = _reportDate
+                    endDate = _reportDate
                 Case "Week"
-                    Select Case reportDate1.DayOfWeek
+                    Select Case _reportDate.DayOfWeek
                         Case DayOfWeek.Monday
                             daysDifference = 0
                         Case DayOfWeek.Tuesday
@@ -766,16 +766,16 @@ Public Class Report
                     End Select
                     ' Weeks run Monday to Sunday. For example, a Thursday goes back 3 days to
                     ' Monday, and the end is Monday plus 6.
-                    startDate = reportDate1.AddDays(daysDifference)
+                    startDate = _reportDate.AddDays(daysDifference)
                     endDate = startDate.AddDays(6)
                 Case "Month"
                     ' The month range is built by formatting and then parsing a day-month-year
                     ' string, so it relies on the current culture reading back its own month
                     ' names.
-                    startDate = Date.Parse("1 " & reportDate1.ToString("MMM") & " " & reportDate1.ToString("yyyy"))
+                    startDate = Date.Parse("1 " & _reportDate.ToString("MMM") & " " & _reportDate.ToString("yyyy"))
                     ' Date.DaysInMonth gives the correct last day, including 29 in a leap-year
                     ' February.
-                    endDate = Date.Parse(Date.DaysInMonth(reportDate1.Year, reportDate1.Month).ToString & " " & reportDate1.ToString("MMM") & " " & reportDate1.ToString("yyyy"))
+                    endDate = Date.Parse(Date.DaysInMonth(_reportDate.Year, _reportDate.Month).ToString & " " & _reportDate.ToString("MMM") & " " & _reportDate.ToString("yyyy"))
             End Select
             startDateString = startDate.ToString("dd MMM yyyy")
             endDateString = endDate.ToString("dd MMM yyyy")

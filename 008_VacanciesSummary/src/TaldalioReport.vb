@@ -5,7 +5,7 @@ Imports SoldeTec.SBSXASLib
 Public Class TaldalioReport
     Dim dt As DataTable
     Private reportPeriod As String = "Month"
-    Private reportDate1 As DateTime = DateTime.Today
+    Private _reportDate As DateTime = DateTime.Today
     Dim startDate, endDate As DateTime
     Dim startDateString, endDateString As String
     Dim ResultsList As New List(Of TaldalioVacancyObj)
@@ -94,10 +94,10 @@ Public Class TaldalioReport
     End Property
     Public Property ReportDate As System.DateTime
         Get
-            Return reportDate1
+            Return _reportDate
         End Get
         Set(ByVal Value As System.DateTime)
-            reportDate1 = Value
+            _reportDate = Value
         End Set
     End Property
     Public Property Period As String
@@ -486,12 +486,12 @@ Public Class TaldalioReport
         Try
             Select Case reportPeriod
                 Case "Day"
-                    startDate = reportDate1
-                    endDate = reportDate1
+                    startDate = _reportDate
+                    endDate = _reportDate
                 Case "Week"
                     Dim offset As Integer
-                    'get start and end date of reportDate1
-                    Select Case reportDate1.DayOfWeek
+                    'get start and end date of _reportDate
+                    Select Case _reportDate.DayOfWeek
                         Case System.DayOfWeek.Monday
                             offset = 0
                         Case System.DayOfWeek.Tuesday
@@ -509,17 +509,17 @@ Public Class TaldalioReport
                     End Select
                     ' Weeks run Monday to Sunday. For example, a Wednesday gets offset -2, giving
                     ' the Monday two days earlier, and endDate is that Monday plus 6, the Sunday.
-                    ' Any time of day carried by reportDate1 is ignored, because the queries use
+                    ' Any time of day carried by _reportDate is ignored, because the queries use
                     ' only the yyyy-MM-dd part.
-                    startDate = reportDate1.AddDays(offset)
+                    startDate = _reportDate.AddDays(offset)
                     endDate = startDate.AddDays(6)
                 Case "Month"
                     ' The month abbreviation is written and parsed back with the current culture,
                     ' so both steps agree on the month name. DaysInMonth gives the last day,
                     ' including 29 for February in a leap year.
-                    startDate = DateTime.Parse("1 " & reportDate1.ToString("MMM") & " " & reportDate1.ToString("yyyy"))
+                    startDate = DateTime.Parse("1 " & _reportDate.ToString("MMM") & " " & _reportDate.ToString("yyyy"))
                     endDate =
-                        DateTime.Parse(DateTime.DaysInMonth(reportDate1.Year, reportDate1.Month).ToString & " " & reportDate1.ToString("MMM") & " " & reportDate1.ToString("yyyy"))
+                        DateTime.Parse(DateTime.DaysInMonth(_reportDate.Year, _reportDate.Month).ToString & " " & _reportDate.ToString("MMM") & " " & _reportDate.ToString("yyyy"))
             End Select
             startDateString = startDate.ToString("dd MMM yyyy")
             endDateString = endDate.ToString("dd MMM yyyy")
