@@ -19,7 +19,7 @@ Public Class Report
     ''' both this query and GetVacsPlaced. The 23:59:59 end bound makes the whole last day of the
     ''' period count.
     ''' </summary>
-    Private noTeamsQuery As String = "SELECT Vacancies.JobNumber, Vacancies.UserName, Vacancies.Location, Vacancies.JobStatus, Vacancies.Company, Vacancies.DisplayName,Vacancies.RegDate, Vacancies.VacancyId, Vacancies.JobTitle, Vacancies.Status, Vacancies.Salary as SalaryRange1, Vacancies.Salary1 as SalaryRange2, Vacancies.PaymentTerms,Vacancies.Fee, Vacancies.Discipline as VacDiscipline, Vacancies.PermanentJob From Vacancies Where Vacancies.RegDate>= '{0}T00:00:00' AND Vacancies.RegDate <= '{1}T23:59:59' AND Not Exists(select PlacementId from Placements where Vacancies.JobNumber=VacancyId)"
+    Private GetVacsNotPlaced As String = "SELECT Vacancies.JobNumber, Vacancies.UserName, Vacancies.Location, Vacancies.JobStatus, Vacancies.Company, Vacancies.DisplayName,Vacancies.RegDate, Vacancies.VacancyId, Vacancies.JobTitle, Vacancies.Status, Vacancies.Salary as SalaryRange1, Vacancies.Salary1 as SalaryRange2, Vacancies.PaymentTerms,Vacancies.Fee, Vacancies.Discipline as VacDiscipline, Vacancies.PermanentJob From Vacancies Where Vacancies.RegDate>= '{0}T00:00:00' AND Vacancies.RegDate <= '{1}T23:59:59' AND Not Exists(select PlacementId from Placements where Vacancies.JobNumber=VacancyId)"
 
     Private notInTeam As String = "SELECT Vacancies.JobNumber, Vacancies.UserName, Vacancies.Company, Vacancies.JobStatus, Vacancies.JobTitle, Vacancies.DisplayName, Vacancies.JobStatus,Vacancies.Sector,Vacancies.Location, Vacancies.RegDate, Vacancies.Fee, Vacancies.PermanentJob, Vacancies.Discipline as VacDiscipline FROM  Vacancies INNER JOIN  Users ON Vacancies.UserId = Users.UserId WHERE (Users.TeamId IS NULL) OR (Users.Teamid = '')"
     ''' <summary>
@@ -165,7 +165,7 @@ Public Class Report
             ' The same field is reused for the unplaced query, so the placed rows must already
             ' have been copied into ResultsList.
             dt.Dispose()
-            dt = SoldeTec.Application.DataService.DataServer.SQLQuery(String.Format(noTeamsQuery, startDate.ToString("yyyy-MM-dd"), endDate.ToString("yyyy-MM-dd")))
+            dt = SoldeTec.Application.DataService.DataServer.SQLQuery(String.Format(GetVacsNotPlaced, startDate.ToString("yyyy-MM-dd"), endDate.ToString("yyyy-MM-dd")))
             If dt.Rows.Count > 0 Then
                 PopulateNotPlaced()
             End If

@@ -17,7 +17,7 @@ Public Class TaldalioReport
     ''' Returns only vacancies with no Placements row, so these rows never overlap with
     ''' GetVacsPlaced.
     ''' </summary>
-    Dim noTeamsQuery As String = "SELECT Vacancies.JobNumber, Vacancies.UserName, Vacancies.Location, Vacancies.JobStatus, Vacancies.Company, Vacancies.DisplayName,Vacancies.FullPart, Vacancies.EngagementType,
+    Dim GetVacsNotPlaced As String = "SELECT Vacancies.JobNumber, Vacancies.UserName, Vacancies.Location, Vacancies.JobStatus, Vacancies.Company, Vacancies.DisplayName,Vacancies.FullPart, Vacancies.EngagementType,
                                     Vacancies.RegDate, Vacancies.VacancyId, Vacancies.JobTitle, Vacancies.Status,  Vacancies.PaymentTerms,Vacancies.Fee, Vacancies.Discipline, Vacancies.PermanentJob 
                                     From Vacancies Where Vacancies.RegDate>= '{0}T00:00:00' AND Vacancies.RegDate <= '{1}T23:59:59' AND 
                                     Not Exists(select PlacementId from Placements where Vacancies.JobNumber=VacancyId)"
@@ -135,7 +135,7 @@ Public Class TaldalioReport
             ' ones, and the table keeps that order. With neither flag set, the result is an empty
             ' table.
             If withoutPlacements Then
-                dt = SoldeTec.Application.DataService.DataServer.SQLQuery(String.Format(noTeamsQuery, startDate.ToString("yyyy-MM-dd"), endDate.ToString("yyyy-MM-dd")))
+                dt = SoldeTec.Application.DataService.DataServer.SQLQuery(String.Format(GetVacsNotPlaced, startDate.ToString("yyyy-MM-dd"), endDate.ToString("yyyy-MM-dd")))
                 If dt.Rows.Count > 0 Then
                     PopulateNotPlaced()
                 End If
