@@ -186,8 +186,7 @@ Public Class TaldalioReport
                     End If
                     .DatePlaced = row.Item("DatePlaced")
                     If row.IsNull("StartDate") Then
-                        Dim dtNull As New DateTime(2000, 1, 1)
-                        row("StartDate") = dtNull
+                        row("StartDate") = New DateTime(2000, 1, 1)
                     End If
                     .StartDate = row.Item("StartDate")
                     .Fee = row("Fee").ToString()
