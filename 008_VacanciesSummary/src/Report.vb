@@ -6,7 +6,7 @@ Public Class Report
 #Region "Members"
     Private dt As DataTable
     Private reportPeriod As String = "Month"
-    Private reportDate1 As Date = Date.Today
+    Private _reportDate As Date = Date.Today
     Private startDate As Date
     Private endDate As Date
     Private startDateString As String
@@ -19,7 +19,7 @@ Public Class Report
     ''' both this query and GetVacsPlaced. The 23:59:59 end bound makes the whole last day of the
     ''' period count.
     ''' </summary>
-    Private noTeamsQuery As String = "SELECT Vacancies.JobNumber, Vacancies.UserName, Vacancies.Location, Vacancies.JobStatus, Vacancies.Company, Vacancies.DisplayName,Vacancies.RegDate, Vacancies.VacancyId, Vacancies.JobTitle, Vacancies.Status, Vacancies.Salary as SalaryRange1, Vacancies.Salary1 as SalaryRange2, Vacancies.PaymentTerms,Vacancies.Fee, Vacancies.Discipline as VacDiscipline, Vacancies.PermanentJob From Vacancies Where Vacancies.RegDate>= '{0}T00:00:00' AND Vacancies.RegDate <= '{1}T23:59:59' AND Not Exists(select PlacementId from Placements where Vacancies.JobNumber=VacancyId)"
+    Private GetVacsNotPlaced As String = "SELECT Vacancies.JobNumber, Vacancies.UserName, Vacancies.Location, Vacancies.JobStatus, Vacancies.Company, Vacancies.DisplayName,Vacancies.RegDate, Vacancies.VacancyId, Vacancies.JobTitle, Vacancies.Status, Vacancies.Salary as SalaryRange1, Vacancies.Salary1 as SalaryRange2, Vacancies.PaymentTerms,Vacancies.Fee, Vacancies.Discipline as VacDiscipline, Vacancies.PermanentJob From Vacancies Where Vacancies.RegDate>= '{0}T00:00:00' AND Vacancies.RegDate <= '{1}T23:59:59' AND Not Exists(select PlacementId from Placements where Vacancies.JobNumber=VacancyId)"
 
     Private notInTeam As String = "SELECT Vacancies.JobNumber, Vacancies.UserName, Vacancies.Company, Vacancies.JobStatus, Vacancies.JobTitle, Vacancies.DisplayName, Vacancies.JobStatus,Vacancies.Sector,Vacancies.Location, Vacancies.RegDate, Vacancies.Fee, Vacancies.PermanentJob, Vacancies.Discipline as VacDiscipline FROM  Vacancies INNER JOIN  Users ON Vacancies.UserId = Users.UserId WHERE (Users.TeamId IS NULL) OR (Users.Teamid = '')"
     ''' <summary>
@@ -107,10 +107,10 @@ Public Class Report
 
     Public Property ReportDate() As Date
         Get
-            Return reportDate1
+            Return _reportDate
         End Get
-        Set(ByVal value1 As Date)
-            reportDate1 = value1
+        Set(ByVal value As Date)
+            _reportDate = value
         End Set
     End Property
     Public Property Period() As String
@@ -165,7 +165,7 @@ Public Class Report
             ' The same field is reused for the unplaced query, so the placed rows must already
             ' have been copied into ResultsList.
             dt.Dispose()
-            dt = SoldeTec.Application.DataService.DataServer.SQLQuery(String.Format(noTeamsQuery, startDate.ToString("yyyy-MM-dd"), endDate.ToString("yyyy-MM-dd")))
+            dt = SoldeTec.Application.DataService.DataServer.SQLQuery(String.Format(GetVacsNotPlaced, startDate.ToString("yyyy-MM-dd"), endDate.ToString("yyyy-MM-dd")))
             If dt.Rows.Count > 0 Then
                 PopulateNotPlaced()
             End If
@@ -745,10 +745,10 @@ Public Class Report
         Try
             Select Case reportPeriod
                 Case "Day"
-                    startDate = reportDate1
-                    endDate = reportDate1
+                    startDate = _reportDate
+                    endDate = _reportDate
                 Case "Week"
-                    Select Case reportDate1.DayOfWeek
+                    Select Case _reportDate.DayOfWeek
                         Case DayOfWeek.Monday
                             daysDifference = 0
                         Case DayOfWeek.Tuesday
@@ -766,16 +766,16 @@ Public Class Report
                     End Select
                     ' Weeks run Monday to Sunday. For example, a Thursday goes back 3 days to
                     ' Monday, and the end is Monday plus 6.
-                    startDate = reportDate1.AddDays(daysDifference)
+                    startDate = _reportDate.AddDays(daysDifference)
                     endDate = startDate.AddDays(6)
                 Case "Month"
                     ' The month range is built by formatting and then parsing a day-month-year
                     ' string, so it relies on the current culture reading back its own month
                     ' names.
-                    startDate = Date.Parse("1 " & reportDate1.ToString("MMM") & " " & reportDate1.ToString("yyyy"))
+                    startDate = Date.Parse("1 " & _reportDate.ToString("MMM") & " " & _reportDate.ToString("yyyy"))
                     ' Date.DaysInMonth gives the correct last day, including 29 in a leap-year
                     ' February.
-                    endDate = Date.Parse(Date.DaysInMonth(reportDate1.Year, reportDate1.Month).ToString & " " & reportDate1.ToString("MMM") & " " & reportDate1.ToString("yyyy"))
+                    endDate = Date.Parse(Date.DaysInMonth(_reportDate.Year, _reportDate.Month).ToString & " " & _reportDate.ToString("MMM") & " " & _reportDate.ToString("yyyy"))
             End Select
             startDateString = startDate.ToString("dd MMM yyyy")
             endDateString = endDate.ToString("dd MMM yyyy")
