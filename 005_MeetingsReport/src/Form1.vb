@@ -82,7 +82,6 @@ Public Class Form1
             .ColumnHeadersDefaultCellStyle.BackColor = Color.WhiteSmoke
             .ColumnHeadersDefaultCellStyle.ForeColor = Color.DimGray
             .RowHeadersDefaultCellStyle.BackColor = Color.WhiteSmoke
-            .SelectionMode = DataGridViewSelectionMode.FullRowSelect
             .DefaultCellStyle.SelectionForeColor = SystemColors.HighlightText
             .DefaultCellStyle.SelectionBackColor = SystemColors.Highlight
             .BackgroundColor = Color.White
@@ -91,7 +90,6 @@ Public Class Form1
 
             .AlternatingRowsDefaultCellStyle.BackColor = Color.WhiteSmoke
             .GridColor = Color.Gainsboro
-            .ReadOnly = True
         End With
     End Sub
 
