@@ -77,7 +77,7 @@ Public Class Form1
 
         If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.Cancel Then Exit Sub
 
-        If GetExcelData2(OpenFileDialog1.FileName, Path.GetExtension(OpenFileDialog1.FileName)) = False Then
+        If GetExcelData(OpenFileDialog1.FileName, Path.GetExtension(OpenFileDialog1.FileName)) = False Then
             OpenFileDialog1.Dispose()
             MsgBox("No data")
             Exit Sub
@@ -103,7 +103,7 @@ Public Class Form1
         DataGridView1.DataSource = BindingSource1
     End Sub
 
-    Private Function GetExcelData2(filename As String, fileType As String) As Boolean
+    Private Function GetExcelData(filename As String, fileType As String) As Boolean
 
         Try
             Cursor.Current = Cursors.WaitCursor
