@@ -229,37 +229,37 @@ Public Class Form1
     ''' </summary>
     Private Sub CreateLog(ContactId As String, ByRef dr As DataRow)
 
-        Dim dd1 As DataRow = dsData.Tables("LogItems").NewRow
-        dd1(0) = SoldeTec.Application.Factory.GetStringKey
-        dd1.Item("ItemId") = ContactId
-        dd1.Item("LogDate") = DateTime.Now
+        Dim logItem As DataRow = dsData.Tables("LogItems").NewRow
+        logItem(0) = SoldeTec.Application.Factory.GetStringKey
+        logItem.Item("ItemId") = ContactId
+        logItem.Item("LogDate") = DateTime.Now
         ' Subject is trimmed and capped at 500 characters.
-        dd1.Item("Subject") = StringLimit("E-Mail address " + dr.Item(0) + " has unsubscribed." + Environment.NewLine + "Reason: " + dr.Item(1).ToString, 500)
-        dd1.Item("Type") = 0
-        dd1.Item("ShortUser") = "Admin"
-        dd1.Item("Icon") = 1
-        dd1.Item("UserId") = ""
-        dd1.Item("Highlight") = 1
-        dd1.Item("CompanyId") = ""
-        dd1.Item("HasLogData") = False
-        dd1.EndEdit()
+        logItem.Item("Subject") = StringLimit("E-Mail address " + dr.Item(0) + " has unsubscribed." + Environment.NewLine + "Reason: " + dr.Item(1).ToString, 500)
+        logItem.Item("Type") = 0
+        logItem.Item("ShortUser") = "Admin"
+        logItem.Item("Icon") = 1
+        logItem.Item("UserId") = ""
+        logItem.Item("Highlight") = 1
+        logItem.Item("CompanyId") = ""
+        logItem.Item("HasLogData") = False
+        logItem.EndEdit()
 
         ' Blank notes produce no LogData row, and HasLogData stays False. A sheet of two columns has
         ' the Done column in column 2, and no notes.
         If dr.Table.Columns(2).ColumnName = "Done" OrElse String.IsNullOrEmpty(dr.Item(2).ToString.Trim) = True Then
-            dd1.Item("HasLogData") = False
-            dd1.EndEdit()
+            logItem.Item("HasLogData") = False
+            logItem.EndEdit()
         Else
-            dd1.Item("HasLogData") = True
-            Dim dd2 As DataRow = dsData.Tables("LogData").NewRow
-            dd2(0) = SoldeTec.Application.Factory.GetStringKey
-            dd2.Item(1) = dr.Item(2).ToString.Trim
-            dd2.Item(2) = 0
-            dd1.Item("LogDataId") = dd2.Item(0).ToString
-            dd1.EndEdit()
-            dsData.Tables("LogData").Rows.Add(dd2)
+            logItem.Item("HasLogData") = True
+            Dim logData As DataRow = dsData.Tables("LogData").NewRow
+            logData(0) = SoldeTec.Application.Factory.GetStringKey
+            logData.Item(1) = dr.Item(2).ToString.Trim
+            logData.Item(2) = 0
+            logItem.Item("LogDataId") = logData.Item(0).ToString
+            logItem.EndEdit()
+            dsData.Tables("LogData").Rows.Add(logData)
         End If
-        dsData.Tables("LogItems").Rows.Add(dd1)
+        dsData.Tables("LogItems").Rows.Add(logItem)
     End Sub
 
     ''' <summary>
